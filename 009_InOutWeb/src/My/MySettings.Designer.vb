@@ -44,3 +44,14 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.InOut_Web.My.MySettings
+            Get
+                Return Global.InOut_Web.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
