@@ -1,0 +1,158 @@
+Imports TB_Interface.clsInterfaces
+Imports TB_Interface.TB.Imaging.modImaging
+
+'The program's start: creates the parts through the TB_Interface interfaces, shows the input's frames after the
+'switched-on DSP parts and hands every shown frame to the switched-on output part.
+Public Class frmHost
+    Inherits Form
+
+    Public ReadOnly Inputs As New Dictionary(Of String, Func(Of VideoInputInterface))
+    Public ReadOnly Dsps As New List(Of VideoDspInterface)
+    Public ReadOnly Outputs As New List(Of VideoOutputInterface)
+    Public ReadOnly Active As New List(Of GlobalInterface)
+    Public Input As VideoInputInterface
+
+    Private ReadOnly Menu As New MenuStrip
+    Private ReadOnly mnuInput As New ToolStripMenuItem("Input")
+    Public ReadOnly pic As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Normal}
+    Public ReadOnly lblStatus As New ToolStripStatusLabel
+    Public SnapshotFolder As String = IO.Path.Combine(Application.StartupPath, "Snapshots")
+
+    Public Sub New()
+        Me.Text = "Host"
+        Me.ClientSize = New Size(800, 600)
+        Me.KeyPreview = True
+        Dim Status As New StatusStrip
+        Status.Items.Add(lblStatus)
+        Me.Controls.Add(pic)
+        Me.Controls.Add(Status)
+        Me.Controls.Add(Menu)
+        Me.MainMenuStrip = Menu
+
+        Dsps.AddRange(New VideoDspInterface() {})
+        Menu.Items.Add(mnuInput)
+        For Each Name As String In Inputs.Keys
+            Dim Key As String = Name
+            mnuInput.DropDownItems.Add(Key, Nothing, Sub() SelectInput(Key))
+        Next
+        mnuInput.DropDownItems.Add(New ToolStripSeparator)
+        For Each Part As GlobalInterface In Dsps.Cast(Of GlobalInterface).Concat(Outputs)
+            Menu.Items.Add(PartMenu(Part, True))
+        Next
+        Dim mnuTools As New ToolStripMenuItem("Tools")
+        Menu.Items.Add(mnuTools)
+
+        AddHandler pic.MouseDown, Sub(s, e) ForActive(Sub(p) p.MouseDownExt(s, e))
+        AddHandler pic.MouseMove, Sub(s, e) ForActive(Sub(p) p.MouseMoveExt(s, e))
+        AddHandler pic.MouseUp, Sub(s, e) ForActive(Sub(p) p.MouseUpExt(s, e))
+        AddHandler Me.KeyDown, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyDownExt(s, e))
+        AddHandler Me.KeyPress, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyPressExt(s, e))
+        AddHandler Me.KeyUp, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyUpExt(s, e))
+    End Sub
+
+    'A menu for one part: switch (for DSP and output parts), its commands and its dialogs.
+    Private Function PartMenu(ByVal Part As GlobalInterface, ByVal Switchable As Boolean) As ToolStripMenuItem
+        Dim mnu As New ToolStripMenuItem(Part.ClassDescription)
+        AddHandler Part.SendCommand, AddressOf Part_SendCommand
+        If Switchable Then
+            Dim mnuOn As New ToolStripMenuItem("On") With {.CheckOnClick = True}
+            AddHandler mnuOn.CheckedChanged, Sub() SwitchPart(Part, mnuOn.Checked)
+            mnu.DropDownItems.Add(mnuOn)
+        End If
+        If Part.CommandDictionary IsNot Nothing Then
+            For Each Cmd As KeyValuePair(Of String, Object) In Part.CommandDictionary
+                Dim Item As KeyValuePair(Of String, Object) = Cmd
+                mnu.DropDownItems.Add(Item.Key, Nothing, Sub() Part.ReceiveCommand(Item.Key, Item.Value))
+            Next
+        End If
+        If Part.HasOptionsDialog Then mnu.DropDownItems.Add("Options...", Nothing, Sub() Part.ShowOptionsDialog())
+        Return mnu
+    End Function
+
+    Public Sub SwitchPart(ByVal Part As GlobalInterface, ByVal IsOn As Boolean)
+        Part.ImageNeeded = IsOn
+        If IsOn AndAlso Not Active.Contains(Part) Then Active.Add(Part)
+        If Not IsOn Then Active.Remove(Part)
+    End Sub
+
+    Private Sub ForActive(ByVal Action As Action(Of MouseKeyOutInterface))
+        For Each Part As GlobalInterface In Active.ToArray
+            Action(DirectCast(Part, MouseKeyOutInterface))
+        Next
+    End Sub
+
+    'Stops the old input, creates the chosen one, connects it to its first camera and plays.
+    Public Sub SelectInput(ByVal Name As String)
+        If Input IsNot Nothing Then
+            Input.Play = False
+            Input.DisconnectFromCamera()
+            RemoveHandler Input.ImageArrayIsReady, AddressOf Input_ImageArrayIsReady
+            Active.Remove(Input)
+            Input.Dispose()
+            For i As Integer = mnuInput.DropDownItems.Count - 1 To Inputs.Count + 1 Step -1
+                mnuInput.DropDownItems.RemoveAt(i)
+            Next
+        End If
+        Input = Inputs(Name)()
+        AddHandler Input.ImageArrayIsReady, AddressOf Input_ImageArrayIsReady
+        Active.Insert(0, Input)
+        Dim mnu As ToolStripMenuItem = PartMenu(Input, False)
+        If Input.HasInputDialog Then mnu.DropDownItems.Add("Input dialog...", Nothing, Sub() Input.ShowInputDialog())
+        If Input.HasFormatDialog Then mnu.DropDownItems.Add("Format dialog...", Nothing, Sub() Input.ShowFormatDialog())
+        mnu.DropDownItems.Add("Play", Nothing, Sub() Input.Play = True)
+        mnu.DropDownItems.Add("Stop", Nothing, Sub() Input.Play = False)
+        mnuInput.DropDownItems.Add(mnu)
+        Dim Cameras As New List(Of String)
+        Input.GetCameras(Cameras)
+        lblStatus.Text = Input.ConnectToCamera(If(Cameras.Count > 0, Cameras(0), ""))
+        Input.Play = True
+    End Sub
+
+    Private Sub Input_ImageArrayIsReady(ByVal ImageIdentifier As Integer, ByVal ImageSize As Size, ByVal BitsPerPixel As Integer, ByVal Stride As Integer)
+        Dim Frame As Bitmap = ArrayToBitmapData(Input.ImageByteArray, ImageSize, PixelFormatInBytes(BitsPerPixel \ 8))
+        If Frame Is Nothing Then Exit Sub
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Sub() ShowFrame(Frame)))
+        Else
+            ShowFrame(Frame)
+        End If
+    End Sub
+
+    'The frame path: every switched-on DSP part draws on the frame, then the output part gets it.
+    Public Sub ShowFrame(ByVal Frame As Bitmap)
+        If Frame.PixelFormat <> Imaging.PixelFormat.Format24bppRgb Then BitmapToNewPixelFormat(Frame, Imaging.PixelFormat.Format24bppRgb)
+        Using gr As Graphics = Graphics.FromImage(Frame)
+            For Each Dsp As VideoDspInterface In Dsps
+                If Active.Contains(Dsp) Then Dsp.CalcDsp(Frame, gr)
+            Next
+        End Using
+        For Each Output As VideoOutputInterface In Outputs
+            Dim PaintOnExternalObject As Boolean
+            If Active.Contains(Output) Then Output.CalcOutput(Frame, pic.ClientSize, PaintOnExternalObject)
+        Next
+        Dim Old As Image = pic.Image
+        pic.Image = Frame
+        If Old IsNot Nothing Then Old.Dispose()
+    End Sub
+
+    'Commands that the parts send: a snapshot is saved, STOP stops the input, the rest is shown.
+    Private Sub Part_SendCommand(ByVal Sender As Object, ByVal Cmd As String, ByRef Value As Object)
+        Select Case Cmd
+            Case "[CMD]SAVE_IMAGE"
+                IO.Directory.CreateDirectory(SnapshotFolder)
+                Dim FileName As String = IO.Path.Combine(SnapshotFolder, Now.ToString("yyyyMMdd_HHmmss_fff") & ".png")
+                DirectCast(Value, Image).Save(FileName, Imaging.ImageFormat.Png)
+                lblStatus.Text = "Saved " & FileName
+            Case "[CMD]STOP"
+                If Input IsNot Nothing Then Input.Play = False
+                lblStatus.Text = "Input stopped"
+            Case Else
+                lblStatus.Text = Cmd
+        End Select
+    End Sub
+
+    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+        If Input IsNot Nothing Then Input.Play = False
+        MyBase.OnFormClosed(e)
+    End Sub
+End Class
