@@ -46,7 +46,7 @@ Public Class clsImageManipulation
 
     Private CalcValue As Integer
 
-    Public Function AdditionalModulFunction(ByRef VariantData As Object) As Object
+    Public Function AdditionalModulFunction(ByRef VariantData As Object) As Object Implements TB_Interface.clsInterfaces.GlobalInterface.AdditionalModulFunction
         Return 0
     End Function
 
@@ -67,7 +67,7 @@ Public Class clsImageManipulation
                 Dim CalcIndexList As New List(Of String)
                 Dim NumberArray As New List(Of Int32)
                 CalcIndexList.AddRange([Enum].GetNames(GetType(clsCalc.CalcIndexEnum)))
-                NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), [Integer]()))
+                NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), Integer()))
             Catch ex As Exception
                 CalcIndex = clsCalc.CalcIndexEnum.None
             End Try
@@ -108,7 +108,7 @@ Public Class clsImageManipulation
             Dim CalcIndexList As New List(Of String)
             Dim NumberArray As New List(Of Int32)
             CalcIndexList.AddRange([Enum].GetNames(GetType(clsCalc.CalcIndexEnum)))
-            NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), [Integer]()))
+            NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), Integer()))
             For n = 0 To CalcIndexList.Count - 1
                 If CalcIndexList(n) = Cmd Then
                     CalcIndex = CType(NumberArray(n), clsCalc.CalcIndexEnum)
@@ -140,7 +140,7 @@ Public Class clsImageManipulation
         m_CommandDictionary.Add("[1]Show", 1)
 
         CalcIndexList.AddRange([Enum].GetNames(GetType(clsCalc.CalcIndexEnum)))
-        NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), [Integer]()))
+        NumberArray.AddRange(CType([Enum].GetValues(GetType(clsCalc.CalcIndexEnum)), Integer()))
 
         For n = 0 To CalcIndexList.Count - 1
             ' The value stored is the enum's integer, which is paired with its name by position in
@@ -186,7 +186,7 @@ Public Class clsImageManipulation
 #End Region
 
 
-    Public Event SendCommand(ByVal ReceiverID As Integer, ByVal Cmd As String, ByVal Value As Object) Implements TB_Interface.clsInterfaces.GlobalInterface.SendCommand
+    Public Event SendCommand(ByVal Sender As Object, ByVal Cmd As String, ByRef Value As Object) Implements TB_Interface.clsInterfaces.GlobalInterface.SendCommand
 
     Dim cDongle As New clsDongle
     Dim cCalc As New clsCalc
@@ -307,7 +307,8 @@ Public Class clsImageManipulation
                 IntArray(1) = CalcValue
         End Select
 
-        cCalc.PixelManipulationCalc(ByteArray, SecondBitmapArray, SrcBitmap.Size, SrcBitmap.PixelFormat, IntArray)
+        ' PixelManipulationCalc has no None case and would return black, so None skips it.
+        If CalcIndex <> clsCalc.CalcIndexEnum.None Then cCalc.PixelManipulationCalc(ByteArray, SecondBitmapArray, SrcBitmap.Size, SrcBitmap.PixelFormat, IntArray)
 
 
         Dim DstBitmap As Bitmap = Tb.Imaging.modImaging.ArrayToBitmapData(ByteArray, SrcBitmap.Size, SrcBitmap.PixelFormat)
