@@ -29,7 +29,7 @@ Public Class frmHost
         Me.Controls.Add(Menu)
         Me.MainMenuStrip = Menu
 
-        Dsps.AddRange(New VideoDspInterface() {})
+        Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation})
         Menu.Items.Add(mnuInput)
         For Each Name As String In Inputs.Keys
             Dim Key As String = Name
