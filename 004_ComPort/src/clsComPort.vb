@@ -511,8 +511,8 @@ Closed:
 		' The name is only a start value, and ConnectTo or CheckIfDeviceIsOk replace it. The
 		' settings are 19200 baud, 8N1.
 		LocCom = New SerialPort("COM1", 19200, Parity.None, 8, StopBits.One)
-		' DataReceived fires as soon as one byte is waiting.
-		LocCom.ReceivedBytesThreshold = 1
+		' DataReceived fires as soon as one byte is waiting: 1 is the default ReceivedBytesThreshold,
+		' which is not set here because Mono's setter throws NotImplementedException.
 		Return LocCom
 	End Function
 	''' <summary>

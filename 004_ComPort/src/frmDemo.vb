@@ -288,6 +288,13 @@ Public Class frmDemo
         End If
     End Sub
 
+    Private Sub frmDemo_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Ends the send thread, whose events would otherwise reach the closed form, and releases
+        ' the joystick.
+        cComPort.ExitActive = True
+        chkJoyStick.Checked = False
+    End Sub
+
     Private Delegate Sub RefreshComStateDelegate(ByVal ConnectionState As ComPort.clsComPort.ConnectionStateEnum)
     Private Delegate Sub StringDelegate(ByVal DataString As String)
     Private Delegate Sub ErrorEventDelegate(ByVal ex As System.Exception)
