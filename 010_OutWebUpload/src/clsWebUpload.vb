@@ -15,7 +15,13 @@ Public Class clsWebUpload
     Private m_ImageNeeded As Boolean
     Private m_ClassOrdnerNumber As Integer
     Private m_CommandDictionary As New System.Collections.Generic.Dictionary(Of String, Object)
-    Public Event SendCommand(ByVal Cmd As String, ByVal Value As Object) Implements GlobalInterface.SendCommand
+    Public Event SendCommand(ByVal Sender As Object, ByVal Cmd As String, ByRef Value As Object) Implements GlobalInterface.SendCommand
+    Public Event KeyboardKeyDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoOutputInterface.KeyboardKeyDownEvent
+    Public Event KeyboardKeyPressEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Implements VideoOutputInterface.KeyboardKeyPressEvent
+    Public Event KeyboardKeyUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoOutputInterface.KeyboardKeyUpEvent
+    Public Event MouseDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoOutputInterface.MouseDownEvent
+    Public Event MouseMoveEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoOutputInterface.MouseMoveEvent
+    Public Event MouseUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoOutputInterface.MouseUpEvent
 
     Private m_Dongle As DongleEnum
 
@@ -26,6 +32,17 @@ Public Class clsWebUpload
 
     Public Function AdditionalModulFunction(ByRef VariantData As Object) As Object Implements VideoOutputInterface.AdditionalModulFunction
         Return 0
+    End Function
+
+    'The dialogs are reached through CommandDictionary; there is no separate options dialog.
+    Public ReadOnly Property HasOptionsDialog() As Boolean Implements VideoOutputInterface.HasOptionsDialog
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Function ShowOptionsDialog() As Boolean Implements VideoOutputInterface.ShowOptionsDialog
+        Return False
     End Function
 
     Public Property ClassAboutInfo() As String Implements VideoOutputInterface.ClassAboutInfo
