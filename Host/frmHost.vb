@@ -30,6 +30,7 @@ Public Class frmHost
         Me.MainMenuStrip = Menu
 
         Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation})
+        Outputs.Add(New Out_WebUpload.clsWebUpload)
         Menu.Items.Add(mnuInput)
         For Each Name As String In Inputs.Keys
             Dim Key As String = Name
@@ -40,6 +41,8 @@ Public Class frmHost
             Menu.Items.Add(PartMenu(Part, True))
         Next
         Dim mnuTools As New ToolStripMenuItem("Tools")
+        mnuTools.DropDownItems.Add("ComPort", Nothing, Sub() Call New ComPort.frmDemo().Show())
+        mnuTools.DropDownItems.Add("Joystick", Nothing, Sub() Call New DxInput.frmDemo().Show())
         Menu.Items.Add(mnuTools)
 
         AddHandler pic.MouseDown, Sub(s, e) ForActive(Sub(p) p.MouseDownExt(s, e))
