@@ -379,7 +379,7 @@ Partial Public Class clsMotionDetection
         Best
     End Enum
 
-    Sub KeyboardKeyDownExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyDown
+    Sub KeyboardKeyDownExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyDownExt
 
         ' After confirmation, Escape drops the manually drawn mask image.
         If e.KeyCode = Keys.Escape Then
@@ -389,15 +389,15 @@ Partial Public Class clsMotionDetection
             End If
         End If
     End Sub
-    Sub KeyboardKeyPressExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyPress
+    Sub KeyboardKeyPressExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyPressExt
 
     End Sub
 
-    Sub KeyboardKeyUpExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyUp
+    Sub KeyboardKeyUpExt(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements clsInterfaces.MouseKeyOutInterface.KeyboardKeyUpExt
     End Sub
 
 
-    Sub MouseUpExt(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements clsInterfaces.MouseKeyOutInterface.MouseUp
+    Sub MouseUpExt(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements clsInterfaces.MouseKeyOutInterface.MouseUpExt
         ' A release is handled by the same code as a move to the release position.
         MouseMoveExt(sender, e)
     End Sub
