@@ -89,35 +89,34 @@ Public Class MotionDetectionTests
         Assert.Equal(Color.White.ToArgb, Shown.GetPixel(100, 120).ToArgb)
     End Sub
 
+    'The rectangle sent for a grey frame followed by one with the square, by a new part with these commands.
+    Private Function Moved(Square As Rectangle, Brightness As Integer, ParamArray Commands() As String) As Rectangle
+        Run(NewPart(Commands), Frame, Frame(Square, Brightness))
+        Return Rects.Last
+    End Function
+
     <Fact>
     Public Sub SmallChangesAndSmallObjectsAreNoise()
         'A brightness step below the auto noise threshold (30) is noise, a larger one moves.
-        Dim Part As VideoDspInterface = NewPart("[3]Motion speed: Quick")
-        Run(Part, Frame, Frame(Block, 120))
-        Assert.Equal(Whole, Rects.Last)
-        Run(Part, Frame(Block, 140))
-        Assert.True(Rects.Last.Contains(Block))
-
+        Assert.Equal(Whole, Moved(Block, 120, "[3]Motion speed: Quick"))
+        Assert.True(Moved(Block, 140, "[3]Motion speed: Quick").Contains(Block))
         'A square of 0.13 % of the frame is below the auto object size (2 %), unless that is switched off.
         Dim Small As New Rectangle(50, 50, 10, 10)
-        Part = NewPart("[3]Motion speed: Quick")
-        Run(Part, Frame, Frame(Small))
-        Assert.Equal(Whole, Rects.Last)
-        Part = NewPart("[3]Motion speed: Quick", "[4]Object size noise reduction: none")
-        Run(Part, Frame, Frame(Small))
-        Assert.True(Rects.Last.Contains(Small) AndAlso Rects.Last.Width < 20, Rects.Last.ToString)
+        Assert.Equal(Whole, Moved(Small, 255, "[3]Motion speed: Quick"))
+        Dim Found As Rectangle = Moved(Small, 255, "[3]Motion speed: Quick", "[4]Object size noise reduction: none")
+        Assert.True(Found.Contains(Small) AndAlso Found.Width < 20, Found.ToString)
     End Sub
 
     <Fact>
     Public Sub MaskDrawnWithTheMouseIsIgnoredUntilEscapeClearsIt()
-        Dim Part As VideoDspInterface = NewPart("[1]Mode: Marked", "[3]Motion speed: Quick")
-        Run(Part, Frame)
+        Dim Part As VideoDspInterface = NewPart("[1]Mode: Marked", "[3]Motion speed: Slow", "[5]Hot Spot: none")
+        Run(Part, Frame, Frame, Frame, Frame)
         For y As Integer = Block.Top To Block.Bottom Step 8
             Part.MouseDownExt(Nothing, New MouseEventArgs(MouseButtons.Left, 1, Block.Left, y, 0))
             Part.MouseMoveExt(Nothing, New MouseEventArgs(MouseButtons.Left, 0, Block.Left + 20, y, 0))
             Part.MouseUpExt(Nothing, New MouseEventArgs(MouseButtons.Left, 1, Block.Right, y, 0))
         Next
-        Run(Part, Frame, Frame(Block))
+        Run(Part, Frame(Block))
         Assert.Equal(Whole, Rects.Last)
         Dim Esc As New KeyEventArgs(Keys.Escape)
         Assert.Equal(1, Answering(DialogResult.Yes, Sub() Part.KeyboardKeyDownExt(Nothing, Esc)))
