@@ -136,6 +136,7 @@ Public Class clsPhoto
         End Get
         Set(ByVal value As Boolean)
             m_ExitActive = value
+            fTimeMenu.ExitActive = value
         End Set
     End Property
 

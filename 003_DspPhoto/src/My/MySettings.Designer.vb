@@ -45,3 +45,14 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.Dsp_Photo.My.MySettings
+            Get
+                Return Global.Dsp_Photo.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
