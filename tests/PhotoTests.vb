@@ -1,6 +1,9 @@
 Imports TB_Interface.clsInterfaces
 Imports Xunit
 
+'WinForms under Mono crashes when forms are made on two test threads at once: the test classes run one by one.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class PhotoTests
 
     'Types a delay into the part's time dialog, as a user does after "Show delay options".
