@@ -29,7 +29,7 @@ Public Class frmHost
         Me.Controls.Add(Menu)
         Me.MainMenuStrip = Menu
 
-        Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation})
+        Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation, New Dsp_Photo.clsPhoto, New Dsp_Motion.clsMotionDetection})
         Outputs.Add(New Out_WebUpload.clsWebUpload)
         Menu.Items.Add(mnuInput)
         For Each Name As String In Inputs.Keys
@@ -102,12 +102,20 @@ Public Class frmHost
         Dim mnu As ToolStripMenuItem = PartMenu(Input, False)
         If Input.HasInputDialog Then mnu.DropDownItems.Add("Input dialog...", Nothing, Sub() Input.ShowInputDialog())
         If Input.HasFormatDialog Then mnu.DropDownItems.Add("Format dialog...", Nothing, Sub() Input.ShowFormatDialog())
-        mnu.DropDownItems.Add("Play", Nothing, Sub() Input.Play = True)
+        mnu.DropDownItems.Add("Play", Nothing, Sub() PlayInput())
         mnu.DropDownItems.Add("Stop", Nothing, Sub() Input.Play = False)
         mnuInput.DropDownItems.Add(mnu)
         Dim Cameras As New List(Of String)
         Input.GetCameras(Cameras)
         lblStatus.Text = Input.ConnectToCamera(If(Cameras.Count > 0, Cameras(0), ""))
+        PlayInput()
+    End Sub
+
+    'Plays the input; the switched-on parts are asked for images again (a part that stopped the input waits for it).
+    Public Sub PlayInput()
+        For Each Part As GlobalInterface In Active
+            If Part IsNot Input Then Part.ImageNeeded = True
+        Next
         Input.Play = True
     End Sub
 
@@ -156,6 +164,9 @@ Public Class frmHost
 
     Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
         If Input IsNot Nothing Then Input.Play = False
+        For Each Part As GlobalInterface In Dsps.Cast(Of GlobalInterface).Concat(Outputs)
+            Part.ExitActive = True
+        Next
         MyBase.OnFormClosed(e)
     End Sub
 End Class
