@@ -48,15 +48,20 @@ Public Class clsMobotix
 
     End Sub
 
-    WriteOnly Property ImageMouseClick() As Integer Implements VideoInputInterface.ImageMouseClick
+    WriteOnly Property ImageMouseClick() As Integer
         Set(ByVal value As Integer)
-
+            ' Clicks the camera page value times at ImageMousePosition, counted in pixels of the picture.
+            If fFormat.IsReady = False Then Exit Property
+            Cursor.Position = New Point(fFormat.ImageRectangle.X + CInt(m_MousePosition.X), fFormat.ImageRectangle.Y + CInt(m_MousePosition.Y))
+            For i As Integer = 1 To value
+                SendMouseClick()
+            Next
         End Set
     End Property
 
 #End Region
 
-    Property ImageMousePosition() As System.Drawing.PointF Implements VideoInputInterface.ImageMousePosition
+    Property ImageMousePosition() As System.Drawing.PointF
         Get
             Return m_MousePosition
         End Get
@@ -571,6 +576,8 @@ Public Class clsMobotix
 
     Private m_LinkId As Integer
 
+    Public Property ImageNeeded As Boolean Implements GlobalInterface.ImageNeeded
+
 #Region "Interface_Dispose"
 
     Private disposedValue As Boolean = False        ' So ermitteln Sie überflüssige Aufrufe
@@ -589,7 +596,7 @@ Public Class clsMobotix
 
     ' Dieser Code wird von Visual Basic hinzugefügt, um das Dispose-Objekt richtig zu 
     ' implementieren. Das Löschen sollte nicht geändert werden.
-    Public Sub Dispose() Implements MouseKeyOutInterface.Dispose, GlobalInterface.Dispose
+    Public Sub Dispose() Implements GlobalInterface.Dispose
         ' Den Löschcode nicht ändern. Den Bereinigungscode in Dispose(ByVal disposing As Boolean) einfügen.
         Dispose(True)
         GC.SuppressFinalize(Me)

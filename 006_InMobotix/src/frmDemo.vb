@@ -37,19 +37,7 @@ Partial Public Class frmDemo
     Private ImageRectangle As Rectangle
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
-        Dim newUrl As String
-
-        If txtUserName.Text.Length > 0 Then
-            newUrl = txtUrl.Text
-            If newUrl.StartsWith("http://") Then
-                newUrl = newUrl.Substring(Len("http://"))
-            End If
-            newUrl = "http://" & txtUserName.Text & ":" & MaskedTextBoxPassword.Text & "@" & newUrl
-        Else
-            newUrl = txtUrl.Text
-        End If
-
-        myUrl = New Uri(newUrl)
+        myUrl = New Uri(frmFormat.CameraUrl(txtUrl.Text, txtUserName.Text, MaskedTextBoxPassword.Text))
         WebBrowser.Url = myUrl
     End Sub
 
@@ -71,6 +59,11 @@ Partial Public Class frmDemo
         End Using
         ' The image changed in place, so the picture box must be told to repaint.
         pic.Invalidate()
+    End Sub
+
+    Private Sub GetObjectPosition()
+        ImageRectangle = frmFormat.FindImageRectangle(WebBrowser)
+        m_ImageSize = ImageRectangle.Size
     End Sub
 
     Private Sub Test1()

@@ -24,7 +24,7 @@ Public Class frmFormat
     Private Const WM_PAINT As Integer = &HF
     Private Const WM_PRINTCLIENT As Integer = &H318
     Dim m_IsReady As Boolean
-    Dim ImageRectangle As Rectangle
+    Friend ImageRectangle As Rectangle
     Private m_ImageSize As Size
     Private m_Stride As Integer
     Private m_GrabIsActive As Boolean
@@ -175,4 +175,73 @@ Public Class frmFormat
     Private Sub frmFormat_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         TimerResize.Enabled = True
     End Sub
+
+    ''' <summary>
+    ''' Shows the camera page. User name and password go into the URL as http://user:password@host;
+    ''' an empty URL ends the link.
+    ''' </summary>
+    Public Sub SetUrl(ByVal Url As String, ByVal UserName As String, ByVal Password As String)
+        m_IsReady = False
+        If String.IsNullOrEmpty(Url) Then
+            WebBrowser.Navigate("about:blank")
+            Exit Sub
+        End If
+        WebBrowser.Url = New Uri(CameraUrl(Url, UserName, Password))
+    End Sub
+
+    ''' <summary>
+    ''' The address with the credentials in it; without a user name the address stays as it is.
+    ''' </summary>
+    Public Shared Function CameraUrl(ByVal Url As String, ByVal UserName As String, ByVal Password As String) As String
+        If String.IsNullOrEmpty(UserName) Then Return Url
+        If Url.StartsWith("http://") Then Url = Url.Substring(Len("http://"))
+        Return "http://" & UserName & ":" & Password & "@" & Url
+    End Function
+
+    ''' <summary>
+    ''' Finds the camera picture, the largest image of the page, and keeps its screen position.
+    ''' </summary>
+    Private Sub GetObjectPosition()
+        ImageRectangle = FindImageRectangle(WebBrowser)
+        m_ImageSize = ImageRectangle.Size
+        m_IsReady = m_ImageSize.Width > 0 AndAlso m_ImageSize.Height > 0
+    End Sub
+
+    ''' <summary>
+    ''' Screen rectangle of the largest image in the browser's page; empty while no page is loaded.
+    ''' </summary>
+    Friend Shared Function FindImageRectangle(ByVal Browser As WebBrowser) As Rectangle
+        If Browser.Document Is Nothing Then Return Rectangle.Empty
+        Dim Picture As HtmlElement = Nothing
+        For Each Img As HtmlElement In Browser.Document.Images
+            Dim Area As Integer = Img.OffsetRectangle.Width * Img.OffsetRectangle.Height
+            If Picture Is Nothing OrElse Area > Picture.OffsetRectangle.Width * Picture.OffsetRectangle.Height Then Picture = Img
+        Next
+        If Picture Is Nothing Then Return Rectangle.Empty
+        ' OffsetRectangle is relative to the OffsetParent, so the parents' offsets are added up.
+        Dim Position As Point = Point.Empty
+        Dim Element As HtmlElement = Picture
+        Do While Element IsNot Nothing
+            Position.Offset(Element.OffsetRectangle.Location)
+            Element = Element.OffsetParent
+        Loop
+        Return New Rectangle(Browser.PointToScreen(Position), Picture.OffsetRectangle.Size)
+    End Function
+
+    ''' <summary>
+    ''' Copies the camera picture from the screen; Nothing while no picture was found.
+    ''' </summary>
+    Public Function GrabImage() As Bitmap
+        If ImageRectangle.Width <= 0 OrElse ImageRectangle.Height <= 0 Then Return Nothing
+        m_GrabIsActive = True
+        Try
+            Dim Bm As New Bitmap(ImageRectangle.Width, ImageRectangle.Height, Imaging.PixelFormat.Format24bppRgb)
+            Using g As Graphics = Graphics.FromImage(Bm)
+                g.CopyFromScreen(ImageRectangle.Left, ImageRectangle.Top, 0, 0, ImageRectangle.Size)
+            End Using
+            Return Bm
+        Finally
+            m_GrabIsActive = False
+        End Try
+    End Function
 End Class

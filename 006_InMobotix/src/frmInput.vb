@@ -43,6 +43,10 @@ Public Class frmInput
     End Sub
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
+        ' The typed values become Url, UserName and Password before the change is announced.
+        Url = txtUrl.Text
+        UserName = txtUserName.Text
+        Password = MaskedTextBoxPassword.Text
         RaiseEvent UrlHasChanged()
     End Sub
 
