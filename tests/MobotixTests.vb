@@ -3,6 +3,8 @@ Imports TB_Interface.clsInterfaces
 Imports In_Mobotix
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class MobotixTests
 
     Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
