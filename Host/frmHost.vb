@@ -30,6 +30,7 @@ Public Class frmHost
         Me.MainMenuStrip = Menu
 
         Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation, New Dsp_Photo.clsPhoto, New Dsp_Motion.clsMotionDetection})
+        Inputs.Add("Mobotix network camera", Function() New In_Mobotix.clsMobotix)
         Outputs.Add(New Out_WebUpload.clsWebUpload)
         Menu.Items.Add(mnuInput)
         For Each Name As String In Inputs.Keys
@@ -84,7 +85,7 @@ Public Class frmHost
         Next
     End Sub
 
-    'Stops the old input, creates the chosen one, connects it to its first camera and plays.
+    'Stops the old input and creates the chosen one; its menu lists its cameras to connect to.
     Public Sub SelectInput(ByVal Name As String)
         If Input IsNot Nothing Then
             Input.Play = False
@@ -102,12 +103,27 @@ Public Class frmHost
         Dim mnu As ToolStripMenuItem = PartMenu(Input, False)
         If Input.HasInputDialog Then mnu.DropDownItems.Add("Input dialog...", Nothing, Sub() Input.ShowInputDialog())
         If Input.HasFormatDialog Then mnu.DropDownItems.Add("Format dialog...", Nothing, Sub() Input.ShowFormatDialog())
+        Dim mnuConnect As New ToolStripMenuItem("Connect")
+        mnuConnect.DropDownItems.Add("")
+        AddHandler mnuConnect.DropDownOpening, Sub() ListCameras(mnuConnect)
+        mnu.DropDownItems.Add(mnuConnect)
         mnu.DropDownItems.Add("Play", Nothing, Sub() PlayInput())
         mnu.DropDownItems.Add("Stop", Nothing, Sub() Input.Play = False)
         mnuInput.DropDownItems.Add(mnu)
+    End Sub
+
+    Private Sub ListCameras(ByVal mnuConnect As ToolStripMenuItem)
         Dim Cameras As New List(Of String)
         Input.GetCameras(Cameras)
-        lblStatus.Text = Input.ConnectToCamera(If(Cameras.Count > 0, Cameras(0), ""))
+        mnuConnect.DropDownItems.Clear()
+        For Each Camera As String In Cameras
+            Dim Name As String = Camera
+            mnuConnect.DropDownItems.Add(Name, Nothing, Sub() ConnectInput(Name))
+        Next
+    End Sub
+
+    Public Sub ConnectInput(ByVal Camera As String)
+        lblStatus.Text = Input.ConnectToCamera(Camera)
         PlayInput()
     End Sub
 
@@ -164,7 +180,7 @@ Public Class frmHost
 
     Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
         If Input IsNot Nothing Then Input.Play = False
-        For Each Part As GlobalInterface In Dsps.Cast(Of GlobalInterface).Concat(Outputs)
+        For Each Part As GlobalInterface In Active.Concat(Dsps).Concat(Outputs)
             Part.ExitActive = True
         Next
         MyBase.OnFormClosed(e)
