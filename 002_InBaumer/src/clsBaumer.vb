@@ -1,7 +1,7 @@
 Imports TB_Interface.clsInterfaces
 Imports TB_Interface.Functions
 Imports System.Runtime.InteropServices
-Imports TB_Interface.Imaging.modImaging
+Imports TB_Interface.TB.Imaging.modImaging
 
 
 <ComVisible(False)> _
@@ -257,6 +257,7 @@ Partial Public Class clsBaumer
             Me.m_ImageSize = value
         End Set
     End Property
+    Public Property ImageNeeded As Boolean Implements VideoInputInterface.ImageNeeded
     Public Property BitsPerPixel() As Integer Implements VideoInputInterface.BitsPerPixel
         Get
             Return Me.m_BitsPerPixel
@@ -320,7 +321,7 @@ Partial Public Class clsBaumer
                     ErrorCode = Baumer.Camera.getGain(Nothing, Gain)
                     Baumer.Amplify.ValueMin = Gain.minimum
                     Baumer.Amplify.ValueMax = Gain.maximum
-                    Baumer.Amplify.Value = Gain.current
+                    Baumer.Amplify.Value = value
                 End If
 
                 MyFakt = Baumer.Amplify.ValueMax / 10 'Die max. Verstärkung der Kamera wird in 10 Teile zerlegt um zu ermitteln um wieviel verstärkt werden muss
@@ -716,7 +717,7 @@ Partial Public Class clsBaumer
     ''' One entry with firmware and hardware versions from the last device information read; the
     ''' fields are empty before a connect.
     ''' </summary>
-    Public Function GetPinName(ByVal DeviceName As String) As List(Of String) Implements VideoInputInterface.GetPinName
+    Public Function GetPinName(ByVal DeviceName As String) As List(Of String)
         Dim L As List(Of String) = New List(Of String)
         Dim P As String = "Camera"
 
@@ -899,6 +900,22 @@ Partial Public Class clsBaumer
 
     End Sub
 
+    ''' <summary>
+    ''' Called at each connect: the value ranges count as unknown until they are read from this camera,
+    ''' the next exposure pass is the first one, and the camera gets its image format.
+    ''' </summary>
+    Private Sub SetDefaultSettings()
+        Baumer.Amplify = New MinMaxValueStructure(True)
+        Baumer.WhiteBalance.Exposure = New MinMaxValueStructure(True)
+        Baumer.WhiteBalance.Red = New MinMaxValueStructure(True)
+        Baumer.WhiteBalance.Green = New MinMaxValueStructure(True)
+        Baumer.WhiteBalance.Blue = New MinMaxValueStructure(True)
+        Baumer.WhiteBalance.NeedActiveExposureBalance = True
+        Me.OldCurrentFactorGray = -999
+        Me.ExposureHistory.Clear()
+        Me.SetImageFormat()
+    End Sub
+
     'Setzt die Bildeinstellungen
     Private Sub SetImageFormat()
         ' Always picks the first pixel format and the second image format the camera lists. A
@@ -977,7 +994,7 @@ Partial Public Class clsBaumer
     ''' digits (7 gives "[007]"). The current format is preselected; if it is not listed, the index
     ''' stays -1.
     ''' </summary>
-    Public Function ShowFormatDialog() As Boolean
+    Public Function ShowFormatDialog() As Boolean Implements VideoInputInterface.ShowFormatDialog
         Dim ValueList As New BGAPI.BGAPIX_TypeListINT
         Dim iCurrFormat As New BGAPI.BGAPIX_CameraImageFormat
         Dim MyCur As Windows.Forms.Cursor
@@ -1094,7 +1111,8 @@ Partial Public Class clsBaumer
                         '-----------------------------------------------------------------------------------------------------------------------------------------------------
 
                         Try
-                            Pic = ArrayToBitmapData(Me.m_ImageBufferArray, Me.m_ImageSize, PixelFormatInBytes(CInt(Me.m_BitsPerPixel / 8)), Me.m_Stride, False)
+                            ' A copy: under Mono, libgdiplus crashes reading back a bitmap drawn on over the frame's own memory.
+                            Pic = ArrayToBitmapData(Me.m_ImageBufferArray, Me.m_ImageSize, PixelFormatInBytes(CInt(Me.m_BitsPerPixel / 8)), Me.m_Stride, True)
                             Using BitmapToPicBoxO As Graphics = Graphics.FromImage(Pic)
                                 With BitmapToPicBoxO
                                     ' Ticks are 100 ns, so Ticks / 2000000 grows by 1 every 0.2 s.
@@ -2373,7 +2391,7 @@ Partial Public Class clsBaumer
     Private m_ClassKeyName As String = "BMR"
     Private m_ClassDescription As String = "Get the image from Baumer digital camera"
     Private m_ClassAboutInfo As String = "Northwind Devices Inc."
-    Public Property ClassKeyName() As String
+    Public Property ClassKeyName() As String Implements VideoInputInterface.ClassKeyName
         Get
             Return Me.m_ClassKeyName
         End Get
@@ -2413,12 +2431,12 @@ Partial Public Class clsBaumer
         End Set
     End Property
 
-    Public Event KeyboardKeyDownEvent(ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoInputInterface.KeyboardKeyDownEvent
-    Public Event KeyboardKeyPressEvent(ByVal e As System.Windows.Forms.KeyPressEventArgs) Implements VideoInputInterface.KeyboardKeyPressEvent
-    Public Event KeyboardKeyUpEvent(ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoInputInterface.KeyboardKeyUpEvent
-    Public Event MouseDownEvent(ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseDownEvent
-    Public Event MouseMoveEvent(ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseMoveEvent
-    Public Event MouseUpEvent(ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseUpEvent
+    Public Event KeyboardKeyDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoInputInterface.KeyboardKeyDownEvent
+    Public Event KeyboardKeyPressEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Implements VideoInputInterface.KeyboardKeyPressEvent
+    Public Event KeyboardKeyUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Implements VideoInputInterface.KeyboardKeyUpEvent
+    Public Event MouseDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseDownEvent
+    Public Event MouseMoveEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseMoveEvent
+    Public Event MouseUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Implements VideoInputInterface.MouseUpEvent
 
     Public Property Stride() As Integer Implements TB_Interface.clsInterfaces.VideoInputInterface.Stride
         Get
@@ -2456,7 +2474,7 @@ Partial Public Class clsBaumer
 #End Region
 
 #Region " IDisposable Support "
-    Public Property LinkId As Integer Implements IVideoPorts.LinkId
+    Public Property LinkId As Integer Implements ModuleBaseDataInterface.LinkId
         Get
             Return Me.m_LinkId
         End Get
@@ -2523,7 +2541,7 @@ Partial Public Class clsBaumer
 
 #Region "Dongle Functions"
 
-    Public Property Dongle() As DongleEnum Implements IPorts.Dongle
+    Public Property Dongle() As DongleEnum Implements ModuleBaseDataInterface.Dongle
         Get
             Return Me.cDongle.GetDongle(MyBase.ToString)
         End Get
@@ -2537,18 +2555,18 @@ Partial Public Class clsBaumer
         End Set
     End Property
 
-    Public ReadOnly Property HasOptionsDialog() As Boolean Implements IPorts.HasOptionsDialog
+    Public ReadOnly Property HasOptionsDialog() As Boolean Implements GlobalInterface.HasOptionsDialog
         Get
             Return False        'Im Augenblick haben wir kein Konfigurationsdialog
         End Get
     End Property
 
-    Public Function ShowOptionsDialog() As Boolean Implements IPorts.ShowOptionsDialog
+    Public Function ShowOptionsDialog() As Boolean Implements GlobalInterface.ShowOptionsDialog
         Dim Cancel As Boolean
         Return Cancel
     End Function
 
-    Public Property ClassAboutInfo() As String Implements IAboutKnowing.ClassAboutInfo
+    Public Property ClassAboutInfo() As String Implements ModuleBaseDataInterface.ClassAboutInfo
         Get
             Return Me.m_ClassAboutInfo
         End Get

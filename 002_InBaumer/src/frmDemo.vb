@@ -77,9 +77,10 @@ Public Class frmDemo
         Else
             Dim TempImg As System.Drawing.Bitmap
 
-            ' The bitmap is reused and rebuilt only when the frame size changes.
+            ' The bitmap is reused and rebuilt only when the frame size changes. It has 32 bits per pixel, since
+            ' Mono draws no 24-bit bitmap on screen; LockBits below still takes the frame's 24-bit rows.
             If PictureBox1.Image Is Nothing OrElse PictureBox1.Image.Size <> ImageSize Then
-                PictureBox1.Image = New System.Drawing.Bitmap(ImageSize.Width, ImageSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                PictureBox1.Image = New System.Drawing.Bitmap(ImageSize.Width, ImageSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
             End If
 
             TempImg = CType(PictureBox1.Image, System.Drawing.Bitmap)
