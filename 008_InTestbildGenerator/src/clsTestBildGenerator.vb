@@ -19,7 +19,8 @@ Partial Public Class clsTestBildGenerator
     Private m_Stride As Integer
     Public Event ImageArrayIsReady(ByVal ImageIdentifier As Integer, ByVal ImageSize As System.Drawing.Size, ByVal BitsPerPixel As Integer, ByVal Stride As Integer) Implements VideoInputInterface.ImageArrayIsReady
     Public Event PlayStateHasChanged(ByVal NewPlayState As Boolean) Implements TB_Interface.clsInterfaces.VideoInputInterface.PlayStateHasChanged
-    Public Event SendCommand(ByVal Cmd As String, ByVal Value As Object) Implements GlobalInterface.SendCommand
+    Public Event SendCommand(ByVal Sender As Object, ByVal Cmd As String, ByRef Value As Object) Implements GlobalInterface.SendCommand
+    Public Property ImageNeeded As Boolean Implements GlobalInterface.ImageNeeded
     Private BinaryCounter As Integer
     Private BottomCounter As Integer
     Private WithEvents TimerGenerate As New Timer
@@ -490,6 +491,7 @@ Partial Public Class clsTestBildGenerator
         End Get
     End Property
     Public Sub New()
+        AddHandler fTestbildFormat.FormatHasChanged, AddressOf fTestbildFormat_FormatHasChanged
         fTestbildFormat.TestBildSize = New Size(640, 480)
         m_FpsOldDate = Now
         FrameRateTime = 100
@@ -503,7 +505,10 @@ Partial Public Class clsTestBildGenerator
         Catch ex As Exception
             Stop
         End Try
-        AddHandler fTestbildFormat.FormatHasChanged, AddressOf fTestbildFormat_FormatHasChanged
+    End Sub
+
+    Private Sub fTestbildFormat_FormatHasChanged()
+        Me.ImageSize = fTestbildFormat.TestBildSize
     End Sub
 
     Private Sub fTestbildFormat_BppHasChaged(ByVal NewFormat As System.Drawing.Imaging.PixelFormat) Handles fTestbildFormat.BppHasChaged
@@ -726,6 +731,9 @@ Partial Public Class clsTestBildGenerator
             End Try
         Else
             AutoFileLoaderFile = Nothing
+            For Each Moving As clsMovingPen In Movings
+                Moving.LoadTextList(AutoFileLoaderFile)
+            Next
         End If
     End Sub
 
@@ -734,7 +742,7 @@ Partial Public Class clsTestBildGenerator
         Dim WaitFor As Boolean = False
         AutoFileLoaderDirectory = New IO.DirectoryInfo(AutoFileLoaderDirectory.FullName)
         If Not Reset Then
-            For Each FInf As IO.FileInfo In AutoFileLoaderDirectory.GetFiles("*.ptl ")
+            For Each FInf As IO.FileInfo In AutoFileLoaderDirectory.GetFiles("*.ptl")
                 If WaitFor Then
                     AutoFileLoaderFile = FInf
                     found = True
@@ -747,8 +755,8 @@ Partial Public Class clsTestBildGenerator
             Reset = True
         End If
         If Reset Then
-            If AutoFileLoaderDirectory.GetFiles("*.ptl ").Length > 0 Then
-                AutoFileLoaderFile = (New IO.DirectoryInfo(AutoFileLoaderDirectory.FullName)).GetFiles("*.ptl ")(0)
+            If AutoFileLoaderDirectory.GetFiles("*.ptl").Length > 0 Then
+                AutoFileLoaderFile = (New IO.DirectoryInfo(AutoFileLoaderDirectory.FullName)).GetFiles("*.ptl")(0)
             End If
         End If
         For Each moving As clsMovingPen In Movings

@@ -12,7 +12,8 @@ Public Class frmDemo
     End Sub
 
     Private Sub cTestBildGenerator_ImageArrayIsReady(ByVal ImageIdentifier As Integer, ByVal ImageSize As System.Drawing.Size, ByVal BitsPerPixel As Integer, ByVal Stride As Integer) Handles cTestBildGenerator.ImageArrayIsReady
-        Me.pic.Image = ArrayToImageData(Me.cTestBildGenerator.ImageByteArray, ImageSize, Imaging.PixelFormat.Format24bppRgb)
+        ' The frame is read in the format it was made in; Mono's PictureBox shows no 24 bpp bitmaps, so a 32 bpp copy is shown.
+        Me.pic.Image = New Bitmap(TB.Imaging.modImaging.ArrayToBitmapData(Me.cTestBildGenerator.ImageByteArray, ImageSize, TB.Imaging.modImaging.PixelFormatInBytes(BitsPerPixel \ 8)))
         Me.pic.Invalidate()
     End Sub
 
