@@ -1,0 +1,135 @@
+Imports Xunit
+Imports TB_Interface.clsInterfaces
+Imports In_TestbildGenerator.TB.Imaging.modImaging
+
+'Mono's WinForms crashes natively when two test threads open forms at once: these tests run alone.
+<CollectionDefinition("TestbildGenerator", DisableParallelization:=True)>
+Public Class TestbildGeneratorCollection
+End Class
+
+'The test-image input as a host drives it: through VideoInputInterface, its dialogs and the mouse.
+<Collection("TestbildGenerator")>
+Public Class TestbildGeneratorTests
+
+    <Fact>
+    Public Sub EachPatternGivesFramesOfTheSetSize()
+        Dim Gen As VideoInputInterface = Connect()
+        For Pattern As Integer = 0 To 2
+            Gen.ShowInputDialog()
+            CType(Find("frmTestbildInput", "cmbTestBild"), ComboBox).SelectedIndex = Pattern
+            Dim Frame As Bitmap = NextFrame(Gen, New Size(640, 480), 24)
+            Dim Colors As New List(Of Color)
+            For X As Integer = 0 To Frame.Width - 1 Step 8
+                For Y As Integer = 0 To Frame.Height - 1 Step 8
+                    Colors.Add(Frame.GetPixel(X, Y))
+                Next
+            Next
+            Select Case Pattern
+                Case 0 'grey grid under the test circle
+                    Assert.True(Colors.FindAll(Function(C) C.R = 162 AndAlso C.G = 162 AndAlso C.B = 162).Count > Colors.Count \ 4)
+                Case 1 'random coloured squares
+                    Assert.True(Colors.Distinct.Count > 50)
+                Case 2 'a pen on black
+                    Assert.True(Colors.FindAll(Function(C) C.ToArgb = Color.Black.ToArgb).Count > Colors.Count * 9 \ 10)
+            End Select
+        Next
+        Gen.DisconnectFromCamera()
+    End Sub
+
+    <Fact>
+    Public Sub FormatDialogSetsSizeBitsPerPixelAndFrameRate()
+        Dim Gen As VideoInputInterface = Connect()
+        Gen.ShowFormatDialog()
+        Find("frmTestBildFormat", "txtWidth").Text = "320"
+        Find("frmTestBildFormat", "txtHeight").Text = "200"
+        CType(Find("frmTestBildFormat", "rb32Bpp"), RadioButton).Checked = True
+        Find("frmTestBildFormat", "txtFps").Text = "25"
+        Assert.Equal(40, Gen.FrameRateTime)
+        NextFrame(Gen, New Size(320, 200), 32)
+        'A width outside 100..10000 is not taken.
+        Find("frmTestBildFormat", "txtWidth").Text = "50"
+        NextFrame(Gen, New Size(320, 200), 32)
+        Gen.DisconnectFromCamera()
+    End Sub
+
+    <Fact>
+    Public Sub PointListIsSavedAndLoadedBack()
+        Dim Gen As VideoInputInterface = Connect()
+        Dim Dir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "ptl" & Now.Ticks)).FullName
+        Dim Clicked As New List(Of Point) From {New Point(10, 20), New Point(300, 40)}
+        For Each P As Point In Clicked
+            Gen.MouseDownExt(Nothing, New MouseEventArgs(MouseButtons.Left, 1, P.X, P.Y, 0))
+        Next
+        RightClickOption(Gen, "2", IO.Path.Combine(Dir, "a.ptl"))
+        Assert.Equal(Clicked, ReadPoints(IO.Path.Combine(Dir, "a.ptl")))
+        RightClickOption(Gen, "3")
+        RightClickOption(Gen, "2", IO.Path.Combine(Dir, "empty.ptl"))
+        Assert.Empty(ReadPoints(IO.Path.Combine(Dir, "empty.ptl")))
+        'Loading reaches the moving pens, which exist once the moving-pen pattern has drawn a frame.
+        Gen.ShowInputDialog()
+        CType(Find("frmTestbildInput", "cmbTestBild"), ComboBox).SelectedIndex = 2
+        NextFrame(Gen, New Size(640, 480), 24)
+        RightClickOption(Gen, "1", IO.Path.Combine(Dir, "a.ptl"))
+        RightClickOption(Gen, "2", IO.Path.Combine(Dir, "b.ptl"))
+        Assert.Equal(Clicked, ReadPoints(IO.Path.Combine(Dir, "b.ptl")))
+        Gen.DisconnectFromCamera()
+        IO.Directory.Delete(Dir, True)
+    End Sub
+
+    Private Shared Function Connect() As VideoInputInterface
+        Dim Gen As VideoInputInterface = New In_TestbildGenerator.clsTestBildGenerator
+        Dim Cameras As New List(Of String)
+        Gen.GetCameras(Cameras)
+        Assert.Equal("OK", Gen.ConnectToCamera(Cameras(0)))
+        Gen.Play = True
+        Return Gen
+    End Function
+
+    'Waits for the next frame, checks its format and gives it as a bitmap.
+    Private Shared Function NextFrame(Gen As VideoInputInterface, ExpectedSize As Size, ExpectedBits As Integer) As Bitmap
+        Dim Got As Boolean = False
+        Dim Handler As VideoInputInterface.ImageArrayIsReadyEventHandler = Sub(Id, S, Bits, Stride) Got = True
+        AddHandler Gen.ImageArrayIsReady, Handler
+        Dim Until As Date = Now.AddSeconds(10)
+        While Not Got AndAlso Now < Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+        RemoveHandler Gen.ImageArrayIsReady, Handler
+        Assert.True(Got, "no frame")
+        Assert.Equal(ExpectedSize, Gen.ImageSize)
+        Assert.Equal(ExpectedBits, Gen.BitsPerPixel)
+        Assert.Equal(GetScanline(ExpectedSize, PixelFormatInBytes(ExpectedBits \ 8)), Gen.Stride)
+        Return ArrayToBitmapData(Gen.ImageByteArray, Gen.ImageSize, PixelFormatInBytes(ExpectedBits \ 8))
+    End Function
+
+    'A control of the newest open dialog of that name (earlier tests leave theirs open).
+    Private Shared Function Find(FormName As String, ControlName As String) As Control
+        Return Application.OpenForms.Cast(Of Form).Last(Function(F) F.Name = FormName).Controls.Find(ControlName, True)(0)
+    End Function
+
+    'A right click on the picture, answering the option box and then the file dialog as a user would.
+    Private Shared Sub RightClickOption(Gen As VideoInputInterface, ParamArray Answers As String())
+        Dim Pending As New Queue(Of String)(Answers)
+        Dim T As New Timer With {.Interval = 50}
+        AddHandler T.Tick, Sub()
+                               Dim Dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(F) F.Modal)
+                               If Dialog Is Nothing OrElse Pending.Count = 0 Then Exit Sub
+                               Dim Controls As List(Of Control) = Dialog.Controls.Cast(Of Control).ToList
+                               Dim Field As Control = Controls.FirstOrDefault(Function(C) TypeOf C Is TextBox OrElse (TypeOf C Is ComboBox AndAlso CType(C, ComboBox).DropDownStyle = ComboBoxStyle.DropDown))
+                               Field.Text = Pending.Dequeue
+                               CType(Controls.First(Function(C) TypeOf C Is Button AndAlso {"OK", "Save", "Open"}.Contains(C.Text)), Button).PerformClick()
+                           End Sub
+        T.Start()
+        Gen.MouseDownExt(Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        T.Dispose()
+        Assert.Empty(Pending)
+    End Sub
+
+    Private Shared Function ReadPoints(File As String) As List(Of Point)
+        Using S As IO.FileStream = IO.File.OpenRead(File)
+            Return CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(S), List(Of Point))
+        End Using
+    End Function
+
+End Class
