@@ -30,6 +30,7 @@ Public Class frmHost
         Me.MainMenuStrip = Menu
 
         Dsps.AddRange(New VideoDspInterface() {New Dsp_ImageManipulation.clsImageManipulation, New Dsp_Photo.clsPhoto, New Dsp_Motion.clsMotionDetection})
+        Inputs.Add("Test images", Function() New In_TestbildGenerator.clsTestBildGenerator)
         Inputs.Add("Baumer camera", Function() New In_Baumer.clsBaumer)
         Inputs.Add("Mobotix network camera", Function() New In_Mobotix.clsMobotix)
         Outputs.Add(New Out_WebUpload.clsWebUpload)
