@@ -20,7 +20,7 @@ Public Class frmHost
 
     Public Sub New()
         Me.Text = "Host"
-        Me.ClientSize = New Size(800, 600)
+        Me.ClientSize = New Size(1000, 700)
         Me.KeyPreview = True
         Dim Status As New StatusStrip
         Status.Items.Add(lblStatus)
@@ -40,13 +40,13 @@ Public Class frmHost
             mnuInput.DropDownItems.Add(Key, Nothing, Sub() SelectInput(Key))
         Next
         mnuInput.DropDownItems.Add(New ToolStripSeparator)
-        For Each Part As GlobalInterface In Dsps.Cast(Of GlobalInterface).Concat(Outputs)
-            Menu.Items.Add(PartMenu(Part, True))
-        Next
         Dim mnuTools As New ToolStripMenuItem("Tools")
         mnuTools.DropDownItems.Add("ComPort", Nothing, Sub() Call New ComPort.frmDemo().Show())
         mnuTools.DropDownItems.Add("Joystick", Nothing, Sub() Call New DxInput.frmDemo().Show())
         Menu.Items.Add(mnuTools)
+        For Each Part As GlobalInterface In Dsps.Cast(Of GlobalInterface).Concat(Outputs)
+            Menu.Items.Add(PartMenu(Part, True))
+        Next
 
         AddHandler pic.MouseDown, Sub(s, e) ForActive(Sub(p) p.MouseDownExt(s, e))
         AddHandler pic.MouseMove, Sub(s, e) ForActive(Sub(p) p.MouseMoveExt(s, e))
@@ -185,6 +185,8 @@ Public Class frmHost
         For Each Part As GlobalInterface In Active.Concat(Dsps).Concat(Outputs)
             Part.ExitActive = True
         Next
+        'The other windows (the tools among them) close too, and end their threads.
+        Application.Exit()
         MyBase.OnFormClosed(e)
     End Sub
 End Class
