@@ -4,15 +4,6 @@ Imports Xunit
 'The program's start: test images through the switched-on DSP parts to the output, and the commands the parts send.
 Public Class HostTests
 
-    Private Shared Function WaitFor(ByVal Done As Func(Of Boolean)) As Boolean
-        Dim Until As Date = Now.AddSeconds(15)
-        Do Until Done() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        Return Done()
-    End Function
-
     'Every 8th pixel above the output's time stamp has equal red, green and blue.
     Private Shared Function IsGray(ByVal Picture As Bitmap) As Boolean
         For y As Integer = 0 To Picture.Height - 24 Step 8
@@ -53,7 +44,7 @@ Public Class HostTests
             Main.SelectInput("Test images")
             Main.ConnectInput("Test image")
             Dim Uploaded As String = IO.Path.Combine(FtpDir, "host_001.PNG")
-            Assert.True(WaitFor(Function() IO.File.Exists(Uploaded) AndAlso Main.pic.Image IsNot Nothing))
+            Assert.True(Pump(Function() IO.File.Exists(Uploaded) AndAlso Main.pic.Image IsNot Nothing, 15000))
             Main.Input.Play = False
             Threading.Thread.Sleep(500)
             Using Picture As New Bitmap(Uploaded)
@@ -76,7 +67,7 @@ Public Class HostTests
             Main.SwitchPart(Photo, True)
             Main.SelectInput("Test images")
             Main.ConnectInput("Test image")
-            Assert.True(WaitFor(Function() Not Main.Input.Play))
+            Assert.True(Pump(Function() Not Main.Input.Play, 15000))
             Assert.Single(IO.Directory.GetFiles(Main.SnapshotFolder, "*.png"))
             Assert.Equal("Input stopped", Main.lblStatus.Text)
             Photo.ExitActive = True

@@ -5,16 +5,6 @@ Public Class JoystickComPortTests
 
     Private Const StateFileVariable As String = "DXINPUT_JOYSTICK_FILE"
 
-    'Runs the Windows Forms timers of this thread until Done holds or the time is up.
-    Private Shared Function Pump(ByVal Done As Func(Of Boolean), Optional ByVal Milliseconds As Integer = 5000) As Boolean
-        Dim Until As DateTime = Now.AddMilliseconds(Milliseconds)
-        Do Until Done() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        Return Done()
-    End Function
-
     'Runs Body while the joystick reads its state from a file that starts with Lines.
     Private Shared Sub WithStickFile(ByVal Lines As String(), ByVal Body As Action(Of String))
         Dim StateFile As String = IO.Path.GetTempFileName()

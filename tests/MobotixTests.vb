@@ -18,14 +18,6 @@ Public Class MobotixTests
         Return DirectCast(GetType(clsMobotix).GetField("_fFormat", Hidden).GetValue(Mob), frmFormat)
     End Function
 
-    Private Shared Sub Pump(ByVal Done As Func(Of Boolean))
-        Dim Until As Date = Now.AddSeconds(5)
-        Do Until Done() OrElse Now > Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-    End Sub
-
     <Fact>
     Public Sub TypedAddressIsConnectedAndThePictureIsGrabbedAsFrames()
         Dim Mob As New clsMobotix

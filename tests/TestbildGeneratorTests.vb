@@ -84,11 +84,7 @@ Public Class TestbildGeneratorTests
         Dim Got As Boolean = False
         Dim Handler As VideoInputInterface.ImageArrayIsReadyEventHandler = Sub(Id, S, Bits, Stride) Got = True
         AddHandler Gen.ImageArrayIsReady, Handler
-        Dim Until As Date = Now.AddSeconds(10)
-        While Not Got AndAlso Now < Until
-            Application.DoEvents()
-            Threading.Thread.Sleep(5)
-        End While
+        Pump(Function() Got, 10000)
         RemoveHandler Gen.ImageArrayIsReady, Handler
         Assert.True(Got, "no frame")
         Assert.Equal(ExpectedSize, Gen.ImageSize)
