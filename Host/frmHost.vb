@@ -14,7 +14,9 @@ Public Class frmHost
 
     Private ReadOnly Menu As New MenuStrip
     Private ReadOnly mnuInput As New ToolStripMenuItem("Input")
-    Public ReadOnly pic As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Normal}
+    'The frame is shown 1:1 (mouse positions are frame pixels); a frame larger than the window scrolls.
+    Public ReadOnly pic As New PictureBox With {.SizeMode = PictureBoxSizeMode.AutoSize}
+    Private ReadOnly pnlPicture As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
     Public ReadOnly lblStatus As New ToolStripStatusLabel
     Public SnapshotFolder As String = IO.Path.Combine(Application.StartupPath, "Snapshots")
 
@@ -24,7 +26,8 @@ Public Class frmHost
         Me.KeyPreview = True
         Dim Status As New StatusStrip
         Status.Items.Add(lblStatus)
-        Me.Controls.Add(pic)
+        pnlPicture.Controls.Add(pic)
+        Me.Controls.Add(pnlPicture)
         Me.Controls.Add(Status)
         Me.Controls.Add(Menu)
         Me.MainMenuStrip = Menu
@@ -51,6 +54,7 @@ Public Class frmHost
         AddHandler pic.MouseDown, Sub(s, e) ForActive(Sub(p) p.MouseDownExt(s, e))
         AddHandler pic.MouseMove, Sub(s, e) ForActive(Sub(p) p.MouseMoveExt(s, e))
         AddHandler pic.MouseUp, Sub(s, e) ForActive(Sub(p) p.MouseUpExt(s, e))
+        AddHandler pic.MouseClick, AddressOf pic_MouseClick
         AddHandler Me.KeyDown, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyDownExt(s, e))
         AddHandler Me.KeyPress, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyPressExt(s, e))
         AddHandler Me.KeyUp, Sub(s, e) ForActive(Sub(p) p.KeyboardKeyUpExt(s, e))
@@ -85,6 +89,13 @@ Public Class frmHost
         For Each Part As GlobalInterface In Active.ToArray
             Action(DirectCast(Part, MouseKeyOutInterface))
         Next
+    End Sub
+
+    'A click on the picture goes to the input as its position in the frame and one click (the network camera
+    'clicks its page there); inputs that read no such command pass over it.
+    Private Sub pic_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If Input Is Nothing OrElse e.Button <> MouseButtons.Left Then Exit Sub
+        Input.AdditionalModulFunction(New List(Of String) From {"ImageMousePosition|" & e.X & ";" & e.Y, "ImageMouseClick|1"})
     End Sub
 
     'Stops the old input and creates the chosen one; its menu lists its cameras to connect to.
@@ -159,8 +170,12 @@ Public Class frmHost
             Dim PaintOnExternalObject As Boolean
             If Active.Contains(Output) Then Output.CalcOutput(Frame, pic.ClientSize, PaintOnExternalObject)
         Next
+        'Mono leaves a 24-bit bitmap on screen undrawn, large ones always: the picture shows a 32-bit copy.
         Dim Old As Image = pic.Image
-        pic.Image = Frame
+        Dim Shown As Bitmap = Frame
+        BitmapToNewPixelFormat(Shown, Imaging.PixelFormat.Format32bppRgb)
+        pic.Image = Shown
+        Frame.Dispose()
         If Old IsNot Nothing Then Old.Dispose()
     End Sub
 

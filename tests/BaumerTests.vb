@@ -58,6 +58,11 @@ Public Class BaumerTests
             'No licence key: the caption is drawn into the top rows, which the scene paints like row 100.
             Dim Row100 = F.Bytes.Skip(100 * 1920).Take(1920)
             Assert.Contains(Enumerable.Range(0, 20), Function(y) Not F.Bytes.Skip(y * 1920).Take(1920).SequenceEqual(Row100))
+            'Stopped, then played again: the frames go on.
+            Cam.Play = False
+            Threading.Thread.Sleep(100)
+            Cam.Play = True
+            NextFrame(Cam)
         Finally
             Cam.Play = False
             Cam.DisconnectFromCamera()

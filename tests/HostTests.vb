@@ -55,6 +55,37 @@ Public Class HostTests
     End Sub
 
     <Fact>
+    Public Sub LargeFrameIsShownWholeAndAClickOnItClicksTheNetworkCameraPage()
+        Using Main As New Host.frmHost
+            Main.Show()
+            Main.SelectInput("Mobotix network camera")
+            Dim Mob As In_Mobotix.clsMobotix = DirectCast(Main.Input, In_Mobotix.clsMobotix)
+            Try
+                'Larger than the 1000x700 window: shown 1:1, its top left corner on screen.
+                Using Red As New Bitmap(1280, 960), gr As Graphics = Graphics.FromImage(Red)
+                    gr.Clear(Color.Red)
+                    Main.ShowFrame(CType(Red.Clone, Bitmap))
+                End Using
+                Assert.Equal(New Size(1280, 960), Main.pic.Size)
+                Using Screen As New Bitmap(1, 1), gr As Graphics = Graphics.FromImage(Screen)
+                    Assert.True(Pump(Function()
+                                         gr.CopyFromScreen(Main.pic.PointToScreen(New Point(5, 5)), Point.Empty, Screen.Size)
+                                         Return Screen.GetPixel(0, 0).ToArgb = Color.Red.ToArgb
+                                     End Function, 3000), "the frame is not drawn")
+                End Using
+                'A click in frame pixels reaches the page's picture, which lies at (10, 20) on the screen.
+                MobotixTests.SetPicture(MobotixTests.FormatOf(Mob), New Rectangle(10, 20, 1280, 960))
+                GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                    Invoke(Main.pic, {New MouseEventArgs(MouseButtons.Left, 1, 1200, 900, 0)})
+                Assert.Equal(New PointF(1200, 900), Mob.ImageMousePosition)
+                Assert.Equal(New Point(1210, 920), Cursor.Position)
+            Finally
+                Mob.ExitActive = True
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SnapshotIsSavedAndStopStopsTheInput()
         Using Main As New Host.frmHost
             Main.SnapshotFolder = IO.Path.Combine(IO.Path.GetTempPath, "host_snapshots_" & Guid.NewGuid.ToString("N"))

@@ -36,6 +36,12 @@ Public Class JoystickComPortTests
                 Assert.True(Pump(Function() Dx.X = 65535))
                 Assert.Equal({32767, -1}, {Dx.Y, Dx.GetPointOfView()(0)})
                 Assert.DoesNotContain(Dx.GetButtons(), Function(b) b <> 0)
+                'What a real stick cannot report is passed over: a value that is no number, a button it lacks; axes
+                'and sliders stay within 0..65535.
+                IO.File.WriteAllLines(StateFile, {"X=abc", "Y=70000", "Z=", "Slider=-5", "Buttons=0,3,13"})
+                Assert.True(Pump(Function() Dx.Y = 65535))
+                Assert.Equal({32767, 32767, 0}, {Dx.X, Dx.Z, Dx.GetSlider()(0)})
+                Assert.Equal({128, 128}, {Dx.GetButtons()(2), Dx.GetButtons().Sum(Function(b) CInt(b))})
                 Dx.UnAllocateDevice()
                 Assert.False(Dx.IsAllocated)
             End Sub)

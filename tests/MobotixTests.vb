@@ -8,13 +8,13 @@ Public Class MobotixTests
     Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     'Mono's WebBrowser loads no page, so the camera picture is placed by hand: at Region on the screen.
-    Private Shared Sub SetPicture(ByVal Format As frmFormat, ByVal Region As Rectangle)
+    Friend Shared Sub SetPicture(ByVal Format As frmFormat, ByVal Region As Rectangle)
         DirectCast(GetType(frmFormat).GetProperty("TimerResize", Hidden).GetValue(Format), Timer).Enabled = False
         GetType(frmFormat).GetField("ImageRectangle", Hidden).SetValue(Format, Region)
         GetType(frmFormat).GetField("m_IsReady", Hidden).SetValue(Format, True)
     End Sub
 
-    Private Shared Function FormatOf(ByVal Mob As clsMobotix) As frmFormat
+    Friend Shared Function FormatOf(ByVal Mob As clsMobotix) As frmFormat
         Return DirectCast(GetType(clsMobotix).GetField("_fFormat", Hidden).GetValue(Mob), frmFormat)
     End Function
 

@@ -70,6 +70,47 @@ Public Class TestbildGeneratorTests
         IO.Directory.Delete(Dir, True)
     End Sub
 
+    <Fact>
+    Public Sub LoadedListStaysAndTheAutoFileLoaderTakesOneFileAfterTheOther()
+        Dim Gen As VideoInputInterface = Connect()
+        Dim Dir As String = IO.Path.Combine(Application.StartupPath, "MovingPen")
+        Dim Lists As New Dictionary(Of String, List(Of Point)) From {{"a.ptl", New List(Of Point) From {New Point(10, 10), New Point(12, 10)}},
+                                                                      {"b.ptl", New List(Of Point) From {New Point(30, 30), New Point(32, 30)}}}
+        For Each Old As String In IO.Directory.GetFiles(Dir, "*.ptl")
+            IO.File.Delete(Old)
+        Next
+        For Each List In Lists
+            RightClickOption(Gen, "3")
+            For Each P As Point In List.Value
+                Gen.MouseDownExt(Nothing, New MouseEventArgs(MouseButtons.Left, 1, P.X, P.Y, 0))
+            Next
+            RightClickOption(Gen, "2", IO.Path.Combine(Dir, List.Key))
+        Next
+        'A small, quick picture, so that the pen passes through a list many times a second.
+        Gen.ShowFormatDialog()
+        Find("frmTestBildFormat", "txtWidth").Text = "100"
+        Find("frmTestBildFormat", "txtHeight").Text = "100"
+        Find("frmTestBildFormat", "txtFps").Text = "50"
+        Gen.ShowInputDialog()
+        CType(Find("frmTestbildInput", "cmbTestBild"), ComboBox).SelectedIndex = 2
+        NextFrame(Gen, New Size(100, 100), 24)
+        Dim Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim Points = Function() CType(GetType(In_TestbildGenerator.clsTestBildGenerator).GetField("TextList", Hidden).GetValue(Gen), List(Of Point))
+        Dim Passes As Integer
+        Dim Pen = CType(GetType(In_TestbildGenerator.clsTestBildGenerator).GetField("Movings", Hidden).GetValue(Gen), List(Of In_TestbildGenerator.clsMovingPen))(0)
+        AddHandler Pen.SelectNextFile, Sub() Passes += 1
+        'Loaded by hand, a list is drawn pass after pass.
+        RightClickOption(Gen, "1", IO.Path.Combine(Dir, "a.ptl"))
+        Assert.True(Pump(Function() Passes >= 3))
+        Assert.Equal(Lists("a.ptl"), Points())
+        'The auto file loader takes the other file after a pass, and then the first again.
+        RightClickOption(Gen, "4", "Yes")
+        Dim First As List(Of Point) = Points().ToList
+        Assert.True(Pump(Function() Not Points().SequenceEqual(First)))
+        Assert.True(Pump(Function() Points().SequenceEqual(First)))
+        Gen.DisconnectFromCamera()
+    End Sub
+
     Private Shared Function Connect() As VideoInputInterface
         Dim Gen As VideoInputInterface = New In_TestbildGenerator.clsTestBildGenerator
         Dim Cameras As New List(Of String)
@@ -107,8 +148,10 @@ Public Class TestbildGeneratorTests
                                If Dialog Is Nothing OrElse Pending.Count = 0 Then Exit Sub
                                Dim Controls As List(Of Control) = Dialog.Controls.Cast(Of Control).ToList
                                Dim Field As Control = Controls.FirstOrDefault(Function(C) TypeOf C Is TextBox OrElse (TypeOf C Is ComboBox AndAlso CType(C, ComboBox).DropDownStyle = ComboBoxStyle.DropDown))
-                               Field.Text = Pending.Dequeue
-                               CType(Controls.First(Function(C) TypeOf C Is Button AndAlso {"OK", "Save", "Open"}.Contains(C.Text)), Button).PerformClick()
+                               'A message box has no field: its button of that name is clicked.
+                               Dim Answer As String = Pending.Dequeue
+                               If Field IsNot Nothing Then Field.Text = Answer : Answer = "OK"
+                               CType(Controls.First(Function(C) TypeOf C Is Button AndAlso {Answer, "Save", "Open"}.Contains(C.Text.Replace("&", ""))), Button).PerformClick()
                            End Sub
         T.Start()
         Gen.MouseDownExt(Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))

@@ -2,7 +2,7 @@
 'its way as a line, so the frames show the points' figure being written again and again.
 Public Class clsMovingPen
 
-    'Raised after one pass through a point list loaded from a file: the auto file loader takes the next list.
+    'Raised after one pass through a point list loaded from a file: the auto file loader, where on, takes the next list.
     Public Event SelectNextFile(ByVal Reset As Boolean)
 
     Public Property ImageSize As Size

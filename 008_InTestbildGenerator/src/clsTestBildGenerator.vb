@@ -668,6 +668,7 @@ Partial Public Class clsTestBildGenerator
         Dim opdia As New OpenFileDialog
         opdia.Filter = "PointList (*.ptl)|*.ptl"
         opdia.InitialDirectory = AutoFileLoaderDirectory.FullName
+        AutoFileLoaderOn = False
         If opdia.ShowDialog = Windows.Forms.DialogResult.OK Then
             AutoFileLoaderFile = New IO.FileInfo(opdia.FileName)
         Else
@@ -680,6 +681,7 @@ Partial Public Class clsTestBildGenerator
     End Sub
     Private AutoFileLoaderFile As IO.FileInfo
     Private AutoFileLoaderDirectory As IO.DirectoryInfo
+    Private AutoFileLoaderOn As Boolean
 
     Public Sub MouseDownExt(sender As Object, e As System.Windows.Forms.MouseEventArgs) Implements TB_Interface.clsInterfaces.MouseKeyOutInterface.MouseDownExt
         Dim Aufl As String
@@ -723,6 +725,7 @@ Partial Public Class clsTestBildGenerator
 
     Private Sub AutoFileLoader()
         If MessageBox.Show("Use auto file loader?", "Auto file loader", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
+            AutoFileLoaderOn = True
             Try
                 AutoFileLoaderDirectory = New IO.DirectoryInfo(AutoFileLoaderDirectory.FullName)
                 SelectNextFile(True)
@@ -730,6 +733,7 @@ Partial Public Class clsTestBildGenerator
                 MsgBox(ex.Message)
             End Try
         Else
+            AutoFileLoaderOn = False
             AutoFileLoaderFile = Nothing
             For Each Moving As clsMovingPen In Movings
                 Moving.LoadTextList(AutoFileLoaderFile)
@@ -740,6 +744,8 @@ Partial Public Class clsTestBildGenerator
     Private Sub SelectNextFile(Reset As Boolean)
         Dim found As Boolean = False
         Dim WaitFor As Boolean = False
+        'A pass through a list ends: the next file only while the auto file loader is on.
+        If Not AutoFileLoaderOn Then Exit Sub
         AutoFileLoaderDirectory = New IO.DirectoryInfo(AutoFileLoaderDirectory.FullName)
         If Not Reset Then
             For Each FInf As IO.FileInfo In AutoFileLoaderDirectory.GetFiles("*.ptl")

@@ -253,7 +253,9 @@ Namespace BGAPI
             Do While Grabber Is Thread.CurrentThread
                 Thread.Sleep(Math.Max(40, Exposure \ 1000))
                 Dim Img As Image = Interlocked.Exchange(Armed, Nothing)
-                If Img Is Nothing OrElse Grabber IsNot Thread.CurrentThread Then Continue Do
+                If Img Is Nothing Then Continue Do
+                'Stopped meanwhile: the buffer is left for the thread of the next start.
+                If Grabber IsNot Thread.CurrentThread Then Interlocked.CompareExchange(Armed, Img, Nothing) : Exit Do
                 Frame += 1
                 Render(Img, Frame)
                 Try

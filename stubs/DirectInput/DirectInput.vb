@@ -6,6 +6,8 @@
 '   POV                   point of view in hundredths of a degree clockwise from north, -1 centred
 '   Buttons               the numbers of the pressed buttons, counting from 1, comma separated
 ' Without the file, or for a name the file leaves out, the stick is centred and no button is pressed.
+' As a real stick reports nothing else, a value that is not a number and a button the stick lacks are passed
+' over, and axes and sliders are kept within 0..65535.
 ' Only the members that clsDxInput calls are here.
 Imports System.IO
 
@@ -241,20 +243,21 @@ Namespace Microsoft.DirectX.DirectInput
                     If Parts.Length <> 2 Then Continue For
                     Dim Name As String = Parts(0).Trim.ToUpperInvariant
                     Dim Values As String() = Parts(1).Split(","c)
+                    Dim Value As Integer
                     Select Case Name
                         Case "SLIDER"
                             For i As Integer = 0 To Math.Min(Values.Length, NewState.Sliders.Length) - 1
-                                NewState.Sliders(i) = CInt(Values(i))
+                                If Integer.TryParse(Values(i), Value) Then NewState.Sliders(i) = Math.Max(0, Math.Min(65535, Value))
                             Next
                         Case "POV"
-                            NewState.Povs(0) = CInt(Values(0))
+                            If Integer.TryParse(Values(0), Value) Then NewState.Povs(0) = Value
                         Case "BUTTONS"
                             For Each Number As String In Values
-                                If Number.Trim <> "" Then NewState.Buttons(CInt(Number) - 1) = 128
+                                If Integer.TryParse(Number, Value) AndAlso Value >= 1 AndAlso Value <= Caps.NumberButtons Then NewState.Buttons(Value - 1) = 128
                             Next
                         Case Else
                             Dim Index As Integer = Array.IndexOf(AxisNames, Name)
-                            If Index >= 0 Then NewState.Axes(Index) = CInt(Values(0))
+                            If Index >= 0 AndAlso Integer.TryParse(Values(0), Value) Then NewState.Axes(Index) = Math.Max(0, Math.Min(65535, Value))
                     End Select
                 Next
             End If
