@@ -303,19 +303,22 @@ Public Class clsPhoto
 
                     If FontSize < 8 Then FontSize = 8
 
-                    Dim f As New Font("Arial", FontSize, FontStyle.Bold, GraphicsUnit.Pixel)
-                    xx = CInt(((SrcBitmap.Width - (gr.MeasureString(Sec.ToString, f).Width))) / 2)
-                    yy = CInt(((SrcBitmap.Height - (gr.MeasureString(Sec.ToString, f).Height))) / 2)
+                    Using f As New Font("Arial", FontSize, FontStyle.Bold, GraphicsUnit.Pixel)
+                        xx = CInt(((SrcBitmap.Width - (gr.MeasureString(Sec.ToString, f).Width))) / 2)
+                        yy = CInt(((SrcBitmap.Height - (gr.MeasureString(Sec.ToString, f).Height))) / 2)
 
 
-                    gr.DrawString(Sec.ToString, f, Brushes.LightGreen, xx, yy)
+                        gr.DrawString(Sec.ToString, f, Brushes.LightGreen, xx, yy)
+                    End Using
 
 
                     If Sec = 0 Then
 
                         ' A translucent white band covering the outer 20 px of the frame marks the
                         ' final second.
-                        gr.DrawRectangle(New Pen(Color.FromArgb(220, 255, 255, 255), 20), New Rectangle(10, 10, SrcBitmap.Width - 20, SrcBitmap.Height - 20))
+                        Using BandPen As New Pen(Color.FromArgb(220, 255, 255, 255), 20)
+                            gr.DrawRectangle(BandPen, New Rectangle(10, 10, SrcBitmap.Width - 20, SrcBitmap.Height - 20))
+                        End Using
 
                     End If
 
@@ -343,7 +346,9 @@ Public Class clsPhoto
         If Me.Dongle <= 1 Then
             ' Now.Ticks counts 100 ns units, so the text moves 6.25 px right and 10 px down per
             ' second, wrapping at the frame edges.
-            gr.DrawString("Photo plugin demo", New Font("arial", 10, FontStyle.Italic), Brushes.Gray, (Now.Ticks / 1600000.0) Mod SrcBitmap.Width, (Now.Ticks / 1000000.0) Mod SrcBitmap.Height)
+            Using f As New Font("arial", 10, FontStyle.Italic)
+                gr.DrawString("Photo plugin demo", f, Brushes.Gray, (Now.Ticks / 1600000.0) Mod SrcBitmap.Width, (Now.Ticks / 1000000.0) Mod SrcBitmap.Height)
+            End Using
         End If
 
     End Function
@@ -387,6 +392,7 @@ Public Class clsPhoto
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                fTimeMenu.Dispose()
             End If
 
             Finalize()

@@ -19,8 +19,10 @@ Friend Class frmTimeMenu
         txtHours.Text = TimeTick.Hours
         txtMinutes.Text = TimeTick.Minutes
         txtSeconds.Text = TimeTick.Seconds
-        txtMilliSeconds.Text = TimeTick.Milliseconds
+        txtMilliSeconds.Text = TimeTick.Milliseconds.ToString("000")
         SetFlag = False
+        ' The set total is the one the host holds now; only an edit to another total is raised.
+        OldTicks = TotalMilliTicks
     End Sub
 
     Private Sub RefreshTime()
