@@ -423,6 +423,11 @@ Partial Public Class clsMotionDetection
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
+            If disposing Then
+                fOptions.Dispose()
+                LinePen.Dispose()
+                If m_MaskBm IsNot Nothing Then m_MaskBm.Dispose()
+            End If
             Me.Finalize()
         End If
         Me.disposedValue = True

@@ -55,11 +55,12 @@ Public Class frmOptions
     End Sub
 
     ''' <summary>
-    ''' Closing while visible is cancelled and the form only hidden, so the instance and its
-    ''' settings survive for the next Show; a close while hidden goes through.
+    ''' The user's close while visible is cancelled and the form only hidden, so the instance and
+    ''' its settings survive for the next Show; a close while hidden, or for any other reason (logoff,
+    ''' application exit), goes through.
     ''' </summary>
     Private Sub frmOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If Me.Visible Then
+        If Me.Visible AndAlso e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
             Me.Visible = False
         End If
