@@ -75,7 +75,7 @@ Public Class BaumerTests
         Dim Cam As VideoInputInterface = Connected(False)
         Try
             Cam.ShowFormatDialog()
-            Dim Dialog As Form = Application.OpenForms.OfType(Of frmBaumerImageFormat).Single
+            Dim Dialog As frmBaumerImageFormat = Application.OpenForms.OfType(Of frmBaumerImageFormat).Single
             Dim List = CType(Dialog.Controls("lstFormat"), ListBox)
             Assert.Equal(3, List.Items.Count)
             Assert.Equal("[001] Binning 2x2 640x480", List.SelectedItem)
@@ -85,9 +85,30 @@ Public Class BaumerTests
             Dim F As Frame = NextFrame(Cam)
             Assert.Equal(New Size(1280, 960), F.Size)
             Assert.Equal(3840, F.Stride)
+            'The format number in the chosen text is set, not its place in the list.
+            Cam.ShowFormatDialog()
+            Dialog.RefresImageFormatList(New List(Of String) From {"[002] Binning 4x4 320x240"}, 0)
+            CType(Dialog.Controls("btnOk"), Button).PerformClick()
+            Assert.Equal(New Size(320, 240), NextFrame(Cam).Size)
         Finally
             Cam.Play = False
             Cam.DisconnectFromCamera()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DemoWindowShowsFramesAndNeedsInitFirst()
+        Dim Demo As New frmDemo
+        Demo.Show()
+        Try
+            'Start and stop before Init: nothing happens; then Init and Start.
+            For Each Name As String In {"Button2", "Button3", "Button1", "Button2"}
+                CType(Demo.Controls(Name), Button).PerformClick()
+            Next
+            Dim Picture = CType(Demo.Controls("PictureBox1"), PictureBox)
+            Assert.True(TestPump.Pump(Function() Picture.Image IsNot Nothing), "no frame in the demo window")
+        Finally
+            Demo.Close()
         End Try
     End Sub
 

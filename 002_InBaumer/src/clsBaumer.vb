@@ -609,7 +609,7 @@ Partial Public Class clsBaumer
                     Ret = Baumer.Camera.getDeviceInformation(Baumer.CameraInfo)
                     L.Add(Baumer.CameraInfo.modelName.ToString)
                     If CameraAllreadyCreated = False Then Baumer.System.releaseCamera(Baumer.Camera)
-                    If SystemAllreadyCreated = False Then Baumer.System.release()
+                    If SystemAllreadyCreated = False And i = j - 1 Then Baumer.System.release()
                 Next
                 If j <= 0 Then Baumer.System.release()
             End If 'Camera nicht erzeugt werden konnte
@@ -664,6 +664,7 @@ Partial Public Class clsBaumer
         Me.m_PinInputIndex = -1
         Me.m_HasSphereDialog = False
 
+        Return I
     End Function
     Public ReadOnly Property IsConnected() As Boolean Implements VideoInputInterface.IsConnected
         Get
@@ -691,12 +692,12 @@ Partial Public Class clsBaumer
                 If value AndAlso Baumer.Camera IsNot Nothing Then
                     Try
                         ErrorCode = Baumer.Camera.setStart(True)
+                        Me.m_Play = True
                     Catch ex As Exception
                         MsgBox("Error in clsBaumer:Play: " & ex.Message)
                         Me.m_Play = False
                     End Try
 
-                    Me.m_Play = True
                     Me.RefreshWhiteBalanceData()
 
                 ElseIf Not value AndAlso Baumer.Camera IsNot Nothing Then
@@ -1756,7 +1757,7 @@ Partial Public Class clsBaumer
         Else
             ' Above the period: 47 ms gives round(2.35) = 2, so 40 ms. Math.Round rounds halves to
             ' even, so 50 ms gives 2.5, then 2, then 40 ms rather than 60.
-            Fakt = CInt(Math.Round(T / 20, 0))
+            Fakt = CInt(Math.Round(T / LightFrequency, 0))
             T = Fakt * LightFrequency
         End If
 
@@ -2000,7 +2001,7 @@ Partial Public Class clsBaumer
                 Baumer.WhiteBalance.Red.ValueMax = FeatureWhiteBalance_Red.maximum
                 Baumer.WhiteBalance.Red.Value = FeatureWhiteBalance_Red.current
                 Baumer.WhiteBalance.Green.ValueMin = FeatureWhiteBalance_Green.minimum
-                Baumer.WhiteBalance.Green.ValueMax = FeatureWhiteBalance_Red.maximum
+                Baumer.WhiteBalance.Green.ValueMax = FeatureWhiteBalance_Green.maximum
                 Baumer.WhiteBalance.Green.Value = FeatureWhiteBalance_Green.current
                 Baumer.WhiteBalance.Blue.ValueMin = FeatureWhiteBalance_Blue.minimum
                 Baumer.WhiteBalance.Blue.ValueMax = FeatureWhiteBalance_Blue.maximum
@@ -2334,7 +2335,6 @@ Partial Public Class clsBaumer
         End Get
         Set(ByVal value As Boolean)
             Me.m_ExitActive = value
-            Me.m_ExitActive = False
         End Set
     End Property
     Public Property StartActive() As Boolean Implements VideoInputInterface.StartActive
@@ -2365,7 +2365,7 @@ Partial Public Class clsBaumer
     End Sub
 
     ''' <summary>
-    ''' Sets the format by list position, in the order ShowFormatDialog built from the camera. A
+    ''' Sets the format number that ShowFormatDialog wrote into the text as "[NNN] ". A
     ''' text without "] " makes Substring throw, which the catch reports.
     ''' </summary>
     Private Sub fBaumerImageFormat_ImageFormatHasChanged(ByVal ListIndex As Integer, ByVal ListText As String) Handles fBaumerImageFormat.ImageFormatHasChanged
@@ -2378,7 +2378,7 @@ Partial Public Class clsBaumer
                 FormatString = ListText.Substring(0, ListText.IndexOf("] "))
                 FormatString = FormatString.Replace("[", "")
 
-                ErrorCode = Baumer.Camera.setImageFormat(ListIndex)
+                ErrorCode = Baumer.Camera.setImageFormat(CInt(FormatString))
             End If
         Catch ex As Exception
             MessageBox.Show("Error in fBaumerImageFormat:ImageFormatHasChanged: " & ex.Message)

@@ -10,11 +10,11 @@ Public Class frmBaumerColors
   Private ExitActive As Boolean                                        'Oggetti del form in caso di chiusura del applicazione (dispose bloccato)
 
   ''' <summary>
-  ''' The first close request only hides the form and cancels the close; the real close runs only
-  ''' when the form is already hidden, which fades it out and saves its position.
+  ''' A user's close request only hides the visible form and cancels the close; any other close (the
+  ''' form already hidden, the application or Windows ending) fades it out and saves its position.
   ''' </summary>
   Private Sub frmBaumerColors_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-    If Me.Visible Then
+    If Me.Visible And e.CloseReason = CloseReason.UserClosing Then
       e.Cancel = True
       Me.Visible = False
     Else
@@ -45,6 +45,7 @@ Public Class frmBaumerColors
     Using g As Graphics = Graphics.FromImage(bbb)
       g.FillRectangle(bbbBrush, New Rectangle(0, 0, bbb.Width, bbb.Height))
     End Using
+    bbbBrush.Dispose()
     Me.BackgroundImage = bbb
 
   End Sub

@@ -80,6 +80,7 @@ Public Class frmDemo
             ' The bitmap is reused and rebuilt only when the frame size changes. It has 32 bits per pixel, since
             ' Mono draws no 24-bit bitmap on screen; LockBits below still takes the frame's 24-bit rows.
             If PictureBox1.Image Is Nothing OrElse PictureBox1.Image.Size <> ImageSize Then
+                If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
                 PictureBox1.Image = New System.Drawing.Bitmap(ImageSize.Width, ImageSize.Height, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
             End If
 
