@@ -67,6 +67,7 @@ Public Class MobotixTests
         Assert.Equal("http://user:secret@127.0.0.1:9/cam", frmFormat.CameraUrl("http://127.0.0.1:9/cam", "user", "secret"))
         Assert.Equal("http://user:secret@127.0.0.1:9/live", frmFormat.CameraUrl("127.0.0.1:9/live", "user", "secret"))
         Assert.Equal("http://127.0.0.1:9/cam", frmFormat.CameraUrl("http://127.0.0.1:9/cam", "", "secret"))
+        Assert.Equal("http://127.0.0.1:9/live", frmFormat.CameraUrl("127.0.0.1:9/live", "", ""))
     End Sub
 
     <Fact>
@@ -109,6 +110,29 @@ Public Class MobotixTests
             Mob.ExitActive = True
             Mob.Dispose()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DisposeStopsTheGrabAndClosesTheWindows()
+        Dim Mob As New clsMobotix
+        Mob.ShowInputDialog()
+        Mob.ShowFormatDialog()
+        Mob.Play = True
+        Mob.Dispose()
+        Assert.False(Mob.Play)
+        Assert.True(FormatOf(Mob).IsDisposed)
+        Assert.True(DirectCast(GetType(clsMobotix).GetField("_fInput", Hidden).GetValue(Mob), Form).IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub DemoTest2AndGrabWithoutAPageDoNothing()
+        Using Demo As New frmDemo
+            Demo.Show()
+            For Each Name As String In {"Button2", "btnGrab"}
+                DirectCast(Demo.Controls.Find(Name, True)(0), Button).PerformClick()
+            Next
+            Assert.Null(DirectCast(Demo.Controls.Find("pic", True)(0), PictureBox).Image)
+        End Using
     End Sub
 
     <Fact>

@@ -405,7 +405,9 @@ Public Class clsMobotix
             ' holds keeps the earlier frame.
             m_ImageByteArray = ImageDataArray
             RaiseEvent ImageArrayIsReady(m_ImageIdentifier, Bm.Size, PixelBits, Stride)
+            Bm.Dispose()
         Else
+            Bm.Dispose()
             Exit Sub
         End If
 
@@ -422,7 +424,7 @@ Public Class clsMobotix
 
 
         Dim ImgSize As Size = ImgSrc.Size
-        Dim Bm As New Bitmap(ImgSize.Width, ImgSize.Height, PixelFormat)
+        Dim Bm As Bitmap
         Dim PixelBytes As Integer = BytesInPixelFormat(PixelFormat)
         Bm = ImgSrc
         ' The bits are locked in the source image's own format, so no pixel conversion takes
@@ -588,6 +590,9 @@ Public Class clsMobotix
         ' disposedValue stops a second Dispose call from running the cleanup again.
         If Me.disposedValue = False Then
             If disposing Then
+                TimerGrab.Dispose()
+                fInput.Dispose()
+                fFormat.Dispose()
             End If
             Finalize()
         End If

@@ -32,6 +32,8 @@ Partial Public Class frmDemo
 
     Public Declare Function SelectObject Lib "gdi32.dll" (ByVal hdc As Integer, ByVal hObject As Integer) As Integer
 
+    Public Declare Function DeleteDC Lib "gdi32.dll" (ByVal hdc As IntPtr) As Boolean
+
     Dim myUrl As Uri
     Private m_ImageSize As Size
     Private ImageRectangle As Rectangle
@@ -46,8 +48,9 @@ Partial Public Class frmDemo
     End Sub
 
     Private Sub btnGrab_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGrab.Click
-        ' The bitmap is made once and reused, so later size changes do not resize it; an empty
-        ' m_ImageSize makes New Bitmap throw.
+        ' The bitmap is made once and reused, so later size changes do not resize it; without a
+        ' picture found by Select there is nothing to grab.
+        If m_ImageSize.Width <= 0 OrElse m_ImageSize.Height <= 0 Then Exit Sub
         If pic.Image Is Nothing Then
             pic.Size = ImageRectangle.Size
             pic.Image = New Bitmap(m_ImageSize.Width, m_ImageSize.Height, PixelFormat.Format24bppRgb)
@@ -72,6 +75,7 @@ Partial Public Class frmDemo
     End Sub
 
     Private Sub Test2()
+        If WebBrowser.Document Is Nothing OrElse WebBrowser.Document.Body Is Nothing OrElse WebBrowser.Document.Body.Children.Count = 0 Then Exit Sub
         Me.WebBrowser.Height = WebBrowser.Document.Body.Children(0).OffsetRectangle.Height 'List item 0.....Rest will be item 1.........
         Me.WebBrowser.Width = WebBrowser.Document.Body.Children(0).OffsetRectangle.Width
 
@@ -100,6 +104,7 @@ Partial Public Class frmDemo
         Dim hDC As IntPtr
         Dim newDC As IntPtr
         Dim SRCCOPY As IntPtr
+        If ImageRectangle.Width <= 0 OrElse ImageRectangle.Height <= 0 Then Exit Sub
         hwnd = Me.Handle
         hwnd = WebBrowser.Handle
 
@@ -113,16 +118,19 @@ Partial Public Class frmDemo
         SRCCOPY = SelectObject(newDC, hBmp)
         SendMessage(hwnd, WM_PRINT, newDC, PRF_CLIENT Or PRF_CHILDREN)
         SelectObject(newDC, SRCCOPY)
-        DeleteObject(newDC)
+        DeleteDC(newDC)
 
         source = Bitmap.FromHbitmap(hBmp)
+        DeleteObject(hBmp)
         Bmp = New Bitmap(ImageRectangle.Width, ImageRectangle.Height, PixelFormat.Format24bppRgb)
         Using g As Graphics = Graphics.FromImage(Bmp)
             ' ImageRectangle is read in the captured window's own pixels, starting at the
             ' browser's top-left corner.
             g.DrawImage(source, New Rectangle(0, 0, Bmp.Width, Bmp.Height), ImageRectangle, GraphicsUnit.Pixel)
         End Using
+        source.Dispose()
     pic.SizeMode = PictureBoxSizeMode.AutoSize
+    If pic.Image IsNot Nothing Then pic.Image.Dispose()
     pic.Image = Bmp
     End Sub
 

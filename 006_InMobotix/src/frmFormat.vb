@@ -132,10 +132,10 @@ Public Class frmFormat
     ''' <summary>
     ''' Cancels the close and moves the form fully off-screen, 10 pixels beyond its own size. At 800
     ''' x 650 it lands at (-810, -660). A form already off-screen, or one with ExitActive set,
-    ''' closes normally.
+    ''' closes normally, as it does when Windows shuts down or the user logs off.
     ''' </summary>
     Private Sub frmFormat_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If ExitActive = False And Me.Left >= 0 And Me.Top >= 0 Then
+        If ExitActive = False And Me.Left >= 0 And Me.Top >= 0 And e.CloseReason <> CloseReason.WindowsShutDown Then
             e.Cancel = True
             Me.Location = New Point(0 - Me.Width - 10, 0 - Me.Height - 10)
         End If
@@ -190,10 +190,11 @@ Public Class frmFormat
     End Sub
 
     ''' <summary>
-    ''' The address with the credentials in it; without a user name the address stays as it is.
+    ''' The address with the credentials in it; without a user name the address stays as it is
+    ''' (given "http://" where it has no scheme).
     ''' </summary>
     Public Shared Function CameraUrl(ByVal Url As String, ByVal UserName As String, ByVal Password As String) As String
-        If String.IsNullOrEmpty(UserName) Then Return Url
+        If String.IsNullOrEmpty(UserName) Then Return If(Url.Contains("://"), Url, "http://" & Url)
         If Url.StartsWith("http://") Then Url = Url.Substring(Len("http://"))
         Return "http://" & UserName & ":" & Password & "@" & Url
     End Function

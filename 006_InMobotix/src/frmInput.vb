@@ -35,8 +35,8 @@ Public Class frmInput
     End Property
     Private Sub frmInput_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' While visible and not exiting, closing only hides the form so it can be shown again with
-        ' its values.
-        If ExitActive = False And Me.Visible Then
+        ' its values; at a Windows shutdown or logoff it closes.
+        If ExitActive = False And Me.Visible And e.CloseReason <> CloseReason.WindowsShutDown Then
             e.Cancel = True
             Me.Visible = False
         End If
