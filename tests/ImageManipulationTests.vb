@@ -105,6 +105,18 @@ Public Class ImageManipulationTests
         Assert.Equal(Color.FromArgb(200, 200, 200), Shown(Part, Frame(Color.FromArgb(200, 200, 200))))
         Assert.Equal(Color.FromArgb(178, 178, 178), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
         Assert.Equal(Color.FromArgb(128, 128, 128), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
+        'A bitmap sent with CalcBitmap takes the place of the previous frame.
+        Part.ReceiveCommand("CalcBitmap", Frame(Color.FromArgb(200, 200, 200)))
+        Assert.Equal(Color.FromArgb(178, 178, 178), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
+    End Sub
+
+    <Fact>
+    Public Sub CalcIpiIsFreeAgainAfterAFailedRun()
+        Dim Calc As Object = GetType(clsImageManipulation).GetField("cCalc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(New clsImageManipulation)
+        'An Adjust array shorter than 12 entries fails the run.
+        Assert.ThrowsAny(Of Exception)(Sub() Calc.CalcIpi(Frame(Color.Gray), 1.0F, 0.0F, 0, False, New Integer(4) {}))
+        Assert.False(Calc.IsBusy)
+        Assert.NotNull(Calc.CalcIpi(Frame(Color.Gray), 1.0F, 0.0F, 0, False, Nothing))
     End Sub
 
     <Fact>

@@ -164,6 +164,7 @@ Class clsCalc
         End If
         If DoCopyIsActive Then Return Nothing
         DoCopyIsActive = True
+        Try
 
         Dim actionIndex As Integer = 0
         Dim totalActions As Integer = 14
@@ -218,6 +219,7 @@ Class clsCalc
         sw.Start()
         'Aktuelle Größe merken
         Dim OriginalBitmapSize As Size = bmSrc.Size
+        Dim OriginalBitmap As Bitmap = bmSrc
 
         '*** bmSrc drehen
         ProgressWort = "STEP 01 (ROT)"
@@ -315,10 +317,10 @@ Class clsCalc
             actionIndex += 1
             MainIndex = (actionIndex / totalActions) * 100
             PixelCalcValue = New Integer() {CalcIndexEnum.BlurInternal, 2, 0}
-            If SpeedMode = SpeedModeEnum.BetterQuick Then PixelCalcValue(2) = 400
             ' PixelValue 8 gives 200, a blend factor of 0.5. A PixelValue of 4 or less leaves
-            ' ImgArray2 unblurred.
+            ' ImgArray2 unblurred. BetterQuick always blurs with 400, a blend factor of 0.75.
             PixelCalcValue(2) = PixelValue / 4 * 100
+            If SpeedMode = SpeedModeEnum.BetterQuick Then PixelCalcValue(2) = 400
             Blur(ImgArray2, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue)
             sw.Stop()
             If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
@@ -420,7 +422,11 @@ Class clsCalc
         ProgressWort = "STEP 13 (ARR)"
         actionIndex += 1
         MainIndex = (actionIndex / totalActions) * 100
+        Dim bmRotated As Bitmap = bmSrc
         bmSrc = ArrayToBitmapData(ImgArray, bmSrc.Size, PixelFormat.Format24bppRgb)
+        ' The rotated copy of step 1 is released. After an early cancel DoRotate returned the
+        ' caller's bitmap, which stays.
+        If bmRotated IsNot OriginalBitmap Then bmRotated.Dispose()
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
         If mImgTime < sw.ElapsedMilliseconds Then mImgTime = sw.ElapsedMilliseconds : mImgInfo = ProgressWort
@@ -432,7 +438,9 @@ Class clsCalc
         ProgressWort = "STEP 14 (ROT)"
         actionIndex += 1
         MainIndex = (actionIndex / totalActions) * 100
+        bmRotated = bmSrc
         bmSrc = Me.DoRotate(bmSrc, -Angle, Nothing, SpeedMode = SpeedModeEnum.Quickest)
+        If bmRotated IsNot bmSrc Then bmRotated.Dispose()
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
         If mImgTime < sw.ElapsedMilliseconds Then mImgTime = sw.ElapsedMilliseconds : mImgInfo = ProgressWort
@@ -476,9 +484,11 @@ Class clsCalc
         ProgressWort = "DONE in " & _
             Math.Round(Now.Subtract(newStartTime).TotalSeconds, 1) _
             & "s" & vbCrLf & "Max: " & mImgInfo & " " & mImgTime & "ms"
-        ' Cleared only at the normal end of the run; IsBusy reports this flag.
-        DoCopyIsActive = False
         Return mConBx
+        Finally
+            ' Cleared at the end of every run, also when a step throws; IsBusy reports this flag.
+            DoCopyIsActive = False
+        End Try
     End Function
     ''' <summary>
     ''' Erzeugt eine Analyse des IPI-Wertes und speichert das Ergebnis in die Eigenschaft IpiAnalyseValue
@@ -510,10 +520,10 @@ Class clsCalc
         Dim b2 As Integer = 0.5 * Arr(NewLineIndex + 2) + 0.5 * Arr(NewLineIndex + 2 + 3)
         Dim mLow As Integer = Math.Min(b3, b1)
         mLow = Math.Min(b3, b2)
-        mLow = Math.Min(b1, b2)
+        mLow = Math.Min(mLow, b1)
         Dim mHigh As Integer = Math.Max(b3, b1)
         mHigh = Math.Max(b3, b2)
-        mHigh = Math.Max(b1, b2)
+        mHigh = Math.Max(mHigh, b1)
         Dim IpiAnalyseValue As Integer = mHigh - mLow
         IpiAnalyseValue *= 10
         If IpiAnalyseValue > 255 Then IpiAnalyseValue = 255
@@ -736,7 +746,7 @@ Class clsCalc
         'jetzt wiederholen wir das Ganze entsprechend oft
         For x As Single = 1 To indexStep
             For y As Integer = 0 To ImageSize.Height
-                MinorIndex = y / ImageSize.Width * 100
+                MinorIndex = y / ImageSize.Height * 100
                 For x2 As Integer = 0 To ImageSize.Width
                     newIndex = (y * Stride + x2 * bpp)
 

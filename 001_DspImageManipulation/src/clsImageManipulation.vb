@@ -217,6 +217,9 @@ Public Class clsImageManipulation
             ' into ByteArray. It is stored only after the call, so each frame is compared with the
             ' previous frame. On the very first frame SecondBitmapArray is still Nothing.
             temp_SecondBitmapArray = CType(ByteArray.Clone(), Byte())
+        Else
+            ' A bitmap sent with CalcBitmap is read on every frame, in the frame's pixel format.
+            SecondBitmapArray = BitmapDataToArray(SecondBitmap, SrcBitmap.PixelFormat)
         End If
 
         Dim IntArray() As Integer
@@ -318,6 +321,7 @@ Public Class clsImageManipulation
             SecondBitmapArray = temp_SecondBitmapArray
         End If
         gr.DrawImage(DstBitmap, 0, 0)
+        DstBitmap.Dispose()
 
         ' This compares enum values, so every licence level at or below HightLightRed gets the
         ' caption. The level is queried again on every frame.
@@ -383,6 +387,7 @@ Public Class clsImageManipulation
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
+            fOptions.Dispose()
             Me.Finalize()
         End If
         Me.disposedValue = True
