@@ -97,6 +97,15 @@ Public Class ImageManipulationTests
     End Sub
 
     <Fact>
+    Public Sub NoiseReductionTakesTheWholeSlider()
+        Dim Part As New clsImageManipulation
+        Dim Col As Color = Color.FromArgb(200, 50, 100)
+        Part.ReceiveCommand("NoiseReduction", Nothing)
+        Part.ReceiveCommand("CalcValue", 1000)
+        Assert.Equal(Col, Shown(Part, Frame(Col)))
+    End Sub
+
+    <Fact>
     Public Sub DifferenceGrayComparesWithThePreviousFrame()
         Dim Part As New clsImageManipulation
         Part.ReceiveCommand("DifferenceGray", Nothing)

@@ -291,7 +291,8 @@ Public Class clsImageManipulation
                 IntArray(1) = CalcValue
             Case clsCalc.CalcIndexEnum.NoiseReduction
                 ReDim Preserve IntArray(2)
-                IntArray(1) = CalcValue
+                ' NoiseReduction's step size is a Byte of 1 to 10: the strength 0–1000 gives 0–10.
+                IntArray(1) = CalcValue / 100
                 IntArray(2) = 10
             Case clsCalc.CalcIndexEnum.ReplaceColor
                 ' No option values are set, so all seven options stay 0.
