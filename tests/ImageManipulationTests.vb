@@ -97,6 +97,15 @@ Public Class ImageManipulationTests
     End Sub
 
     <Fact>
+    Public Sub NoiseReductionTakesTheWholeSlider()
+        Dim Part As New clsImageManipulation
+        Dim Col As Color = Color.FromArgb(200, 50, 100)
+        Part.ReceiveCommand("NoiseReduction", Nothing)
+        Part.ReceiveCommand("CalcValue", 1000)
+        Assert.Equal(Col, Shown(Part, Frame(Col)))
+    End Sub
+
+    <Fact>
     Public Sub DifferenceGrayComparesWithThePreviousFrame()
         Dim Part As New clsImageManipulation
         Part.ReceiveCommand("DifferenceGray", Nothing)
@@ -105,6 +114,18 @@ Public Class ImageManipulationTests
         Assert.Equal(Color.FromArgb(200, 200, 200), Shown(Part, Frame(Color.FromArgb(200, 200, 200))))
         Assert.Equal(Color.FromArgb(178, 178, 178), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
         Assert.Equal(Color.FromArgb(128, 128, 128), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
+        'A bitmap sent with CalcBitmap takes the place of the previous frame.
+        Part.ReceiveCommand("CalcBitmap", Frame(Color.FromArgb(200, 200, 200)))
+        Assert.Equal(Color.FromArgb(178, 178, 178), Shown(Part, Frame(Color.FromArgb(100, 100, 100))))
+    End Sub
+
+    <Fact>
+    Public Sub CalcIpiIsFreeAgainAfterAFailedRun()
+        Dim Calc As Object = GetType(clsImageManipulation).GetField("cCalc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(New clsImageManipulation)
+        'An Adjust array shorter than 12 entries fails the run.
+        Assert.ThrowsAny(Of Exception)(Sub() Calc.CalcIpi(Frame(Color.Gray), 1.0F, 0.0F, 0, False, New Integer(4) {}))
+        Assert.False(Calc.IsBusy)
+        Assert.NotNull(Calc.CalcIpi(Frame(Color.Gray), 1.0F, 0.0F, 0, False, Nothing))
     End Sub
 
     <Fact>
