@@ -111,6 +111,20 @@ Public Class TestbildGeneratorTests
         Gen.DisconnectFromCamera()
     End Sub
 
+    <Fact>
+    Public Sub DisposeStopsTheFramesAndReleasesTheDialogs()
+        Dim Gen As VideoInputInterface = Connect()
+        Gen.ShowFormatDialog()
+        Dim Dialog As Form = Application.OpenForms.Cast(Of Form).Last(Function(F) F.Name = "frmTestBildFormat")
+        NextFrame(Gen, New Size(640, 480), 24)
+        Gen.Dispose()
+        Dim Frames As Integer = 0
+        AddHandler Gen.ImageArrayIsReady, Sub(Id, S, Bits, Stride) Frames += 1
+        Pump(Function() Frames > 0, 1000)
+        Assert.Equal(0, Frames)
+        Assert.True(Dialog.IsDisposed)
+    End Sub
+
     Private Shared Function Connect() As VideoInputInterface
         Dim Gen As VideoInputInterface = New In_TestbildGenerator.clsTestBildGenerator
         Dim Cameras As New List(Of String)

@@ -148,6 +148,8 @@ Partial Public Class clsTestBildGenerator
 
         If m_ImageSize.Width = 0 Or m_ImageSize.Height = 0 Then Exit Sub
         If m_MemoryOption = True OrElse (m_LocalBitmap Is Nothing OrElse m_LocalBitmap.Size <> m_ImageSize) Then
+            If m_gr IsNot Nothing Then m_gr.Dispose()
+            If m_LocalBitmap IsNot Nothing Then m_LocalBitmap.Dispose()
             m_LocalBitmap = New Bitmap(m_ImageSize.Width, m_ImageSize.Height, PixelFormat)
             m_gr = Nothing
         End If
@@ -205,8 +207,9 @@ Partial Public Class clsTestBildGenerator
         For SBreit As Integer = 0 To S.Width + Gridsize * 2 Step Gridsize * 2
             For SHoeh As Integer = 0 To S.Height + Gridsize * 2 Step Gridsize * 2
                 If Rand.Next(5) = 0 Then
-
-                    gr.FillRectangle(New SolidBrush(Color.FromArgb(Rand.Next(255), Rand.Next(255), Rand.Next(255))), New Rectangle(SBreit - SLeft, SHoeh - [STop], Gridsize * 2, Gridsize * 2))
+                    Using B As New SolidBrush(Color.FromArgb(Rand.Next(255), Rand.Next(255), Rand.Next(255)))
+                        gr.FillRectangle(B, New Rectangle(SBreit - SLeft, SHoeh - [STop], Gridsize * 2, Gridsize * 2))
+                    End Using
                 End If
             Next
         Next
@@ -225,10 +228,12 @@ Partial Public Class clsTestBildGenerator
         For H As Integer = CInt(S.Height / 2) To S.Height - 1 Step Gridsize * 2
             gr.DrawLine(P, 0, H, S.Width, H)
         Next
+        P.Dispose()
 
         Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
         Dim SolidBrush As New SolidBrush(RightGrayColorE)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
+        SolidBrush.Dispose()
 
 
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
@@ -309,6 +314,7 @@ Partial Public Class clsTestBildGenerator
         For H As Integer = CInt(S.Height / 2) To S.Height - 1 Step Gridsize * 2
             gr.DrawLine(P, 0, H, S.Width, H)
         Next
+        P.Dispose()
         '90%K/R
         NewRect = New Rectangle(0, 0, S.Width / 10 * 9, S.Height / 10 * 9)
         NewRect = New Rectangle((S.Width - NewRect.Width) / 2, (S.Height - NewRect.Height) / 2, NewRect.Width, NewRect.Height)
@@ -324,16 +330,16 @@ Partial Public Class clsTestBildGenerator
         Dim Bm As New Bitmap(urect.Width, urect.Height)
         Using bg As Graphics = Graphics.FromImage(Bm)
             FillRainbowCircle(bg, Bm.Size)
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(255, 0, 0)), New Rectangle(Bm.Width / 3 * 1 - (Gridsize * 3), Bm.Height / 3 * 1 - (Gridsize * 7), Gridsize * 6, Gridsize * 6))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(0, 255, 0)), New Rectangle(Bm.Width / 3 * 2 - (Gridsize * 3), Bm.Height / 3 * 1 - (Gridsize * 7), Gridsize * 6, Gridsize * 6))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(0, 0, 255)), New Rectangle(Bm.Width / 6 * 3 - (Gridsize * 3), Bm.Height / 4 * 3 - (Gridsize * 0), Gridsize * 6, Gridsize * 6))
+            bg.FillRectangle(Brushes.Red, New Rectangle(Bm.Width / 3 * 1 - (Gridsize * 3), Bm.Height / 3 * 1 - (Gridsize * 7), Gridsize * 6, Gridsize * 6))
+            bg.FillRectangle(Brushes.Lime, New Rectangle(Bm.Width / 3 * 2 - (Gridsize * 3), Bm.Height / 3 * 1 - (Gridsize * 7), Gridsize * 6, Gridsize * 6))
+            bg.FillRectangle(Brushes.Blue, New Rectangle(Bm.Width / 6 * 3 - (Gridsize * 3), Bm.Height / 4 * 3 - (Gridsize * 0), Gridsize * 6, Gridsize * 6))
 
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(255, 255, 0)), New Rectangle(Bm.Width / 7 * 1 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(0, 255, 255)), New Rectangle(Bm.Width / 7 * 2 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(0, 255, 0)), New Rectangle(Bm.Width / 7 * 3 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(255, 0, 255)), New Rectangle(Bm.Width / 7 * 4 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(255, 0, 0)), New Rectangle(Bm.Width / 7 * 5 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
-            bg.FillRectangle(New SolidBrush(Color.FromArgb(0, 0, 255)), New Rectangle(Bm.Width / 7 * 6 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Yellow, New Rectangle(Bm.Width / 7 * 1 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Cyan, New Rectangle(Bm.Width / 7 * 2 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Lime, New Rectangle(Bm.Width / 7 * 3 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Magenta, New Rectangle(Bm.Width / 7 * 4 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Red, New Rectangle(Bm.Width / 7 * 5 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
+            bg.FillRectangle(Brushes.Blue, New Rectangle(Bm.Width / 7 * 6 - (Gridsize * 2), Bm.Height / 6 * 2, Gridsize * 4, Gridsize * 4))
 
             Using bm1 As New Bitmap(12, 1)
                 Using gr1 As Graphics = Graphics.FromImage(bm1)
@@ -341,14 +347,18 @@ Partial Public Class clsTestBildGenerator
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
 
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 1 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 1 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
             Using bm1 As New Bitmap(10, 1)
                 Using gr1 As Graphics = Graphics.FromImage(bm1)
                     gr1.FillRectangle(Brushes.Black, New Rectangle(0, 0, bm1.Width / 2, bm1.Height))
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 2 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 2 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
 
             Using bm1 As New Bitmap(8, 1)
@@ -356,7 +366,9 @@ Partial Public Class clsTestBildGenerator
                     gr1.FillRectangle(Brushes.Black, New Rectangle(0, 0, bm1.Width / 2, bm1.Height))
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 3 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 3 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
 
 
@@ -365,7 +377,9 @@ Partial Public Class clsTestBildGenerator
                     gr1.FillRectangle(Brushes.Black, New Rectangle(0, 0, bm1.Width / 2, bm1.Height))
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 4 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 4 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
 
             Using bm1 As New Bitmap(4, 1)
@@ -373,7 +387,9 @@ Partial Public Class clsTestBildGenerator
                     gr1.FillRectangle(Brushes.Black, New Rectangle(0, 0, bm1.Width / 2, bm1.Height))
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 5 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 5 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
 
             Using bm1 As New Bitmap(2, 1)
@@ -381,19 +397,25 @@ Partial Public Class clsTestBildGenerator
                     gr1.FillRectangle(Brushes.Black, New Rectangle(0, 0, bm1.Width / 2, bm1.Height))
                     gr1.FillRectangle(Brushes.White, New Rectangle(bm1.Width / 2, 0, bm1.Width / 2, bm1.Height))
                 End Using
-                bg.FillRectangle(New TextureBrush(bm1), New Rectangle(Bm.Width / 7 * 6 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                Using Tb As New TextureBrush(bm1)
+                    bg.FillRectangle(Tb, New Rectangle(Bm.Width / 7 * 6 - (Gridsize * 2), Bm.Height / 9 * 5, Gridsize * 4, Gridsize * 4))
+                End Using
             End Using
 
             bg.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-            bg.DrawEllipse(New Pen(Color.White, 3), New Rectangle(Bm.Width * 0.05 - 0, Bm.Height * 0.05 - 0, Bm.Width * 0.9, Bm.Height * 0.9))
+            Using Pw As New Pen(Color.White, 3)
+                bg.DrawEllipse(Pw, New Rectangle(Bm.Width * 0.05 - 0, Bm.Height * 0.05 - 0, Bm.Width * 0.9, Bm.Height * 0.9))
+            End Using
             bg.SmoothingMode = Drawing2D.SmoothingMode.None
         End Using
         Using GPa = New Drawing2D.GraphicsPath
             gr.DrawImage(Bm, NewRect)
         End Using
+        Bm.Dispose()
         Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
         Dim SolidBrush As New SolidBrush(RightGrayColorE)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
+        SolidBrush.Dispose()
 
         'Fpsberechnung
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
@@ -513,6 +535,8 @@ Partial Public Class clsTestBildGenerator
 
     Private Sub fTestbildFormat_BppHasChaged(ByVal NewFormat As System.Drawing.Imaging.PixelFormat) Handles fTestbildFormat.BppHasChaged
         Me.PixelFormat = NewFormat
+        If m_gr IsNot Nothing Then m_gr.Dispose()
+        If m_LocalBitmap IsNot Nothing Then m_LocalBitmap.Dispose()
         Me.m_LocalBitmap = Nothing
     End Sub
 
@@ -789,7 +813,7 @@ Partial Public Class clsTestBildGenerator
             End If
 
         Catch ex As Exception
-            Stop
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -815,6 +839,14 @@ Partial Public Class clsTestBildGenerator
     ' IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
+            If disposing Then
+                TimerGenerate.Dispose()
+                fTestbildFormat.Dispose()
+                fTestbildInput.Dispose()
+                If m_gr IsNot Nothing Then m_gr.Dispose()
+                If m_LocalBitmap IsNot Nothing Then m_LocalBitmap.Dispose()
+                If Fnt IsNot Nothing Then Fnt.Dispose()
+            End If
             Me.Finalize()
         End If
         Me.disposedValue = True

@@ -40,6 +40,8 @@ Public Class frmDemo
         Catch ex As Exception
             ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(with_1.Width) & "x" & CStr(with_1.Height)
         End Try
+        ' Where the bitmap could not be made or locked, the picture box gets Nothing and shows no image.
+        If bmd Is Nothing Then Return Nothing
         'Unmanaged Pointer holen
         Dim Stride As Integer = bmd.Stride
         ' Stride is each row rounded up to a multiple of 4 bytes, so the copy length includes row

@@ -65,8 +65,8 @@ Public Class frmTestBildFormat
 
     Private Sub frmTestbildProperties_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Hides the form instead of closing it, so the instance and its settings are kept. A form
-        ' that is already hidden closes normally.
-        If Me.Visible = True Then
+        ' that is already hidden, or closed by the application's exit, its owner or the system, closes normally.
+        If Me.Visible = True AndAlso e.CloseReason = CloseReason.UserClosing Then
             Me.Visible = False
             e.Cancel = True
         End If
@@ -185,14 +185,14 @@ Public Class frmTestBildFormat
     End Sub
 
     ''' <summary>
-    ''' CheckedChanged fires on both check and uncheck, so one switch raises BppHasChaged twice.
+    ''' CheckedChanged fires on both check and uncheck; only the button being checked raises its format.
     ''' </summary>
     Private Sub rb24Bpp_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rb24Bpp.CheckedChanged
-        RaiseEvent BppHasChaged(Imaging.PixelFormat.Format24bppRgb)
+        If rb24Bpp.Checked Then RaiseEvent BppHasChaged(Imaging.PixelFormat.Format24bppRgb)
     End Sub
 
     Private Sub rb32Bpp_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rb32Bpp.CheckedChanged
-        RaiseEvent BppHasChaged(Imaging.PixelFormat.Format32bppArgb)
+        If rb32Bpp.Checked Then RaiseEvent BppHasChaged(Imaging.PixelFormat.Format32bppArgb)
     End Sub
 
 End Class

@@ -9,8 +9,9 @@ Public Class frmTestbildInput
     End Sub
 
     Private Sub frmTestbildInput_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        ' Hides the form instead of closing it, so the instance and its choice are kept.
-        If Me.Visible = True Then
+        ' Hides the form instead of closing it, so the instance and its choice are kept (not at the application's exit,
+        ' its owner's close or the system's shutdown).
+        If Me.Visible = True AndAlso e.CloseReason = CloseReason.UserClosing Then
             Me.Visible = False
             e.Cancel = True
         End If
