@@ -20,6 +20,13 @@ Public Class ucIpAddress
         End Get
         Set(ByVal Value As Boolean)
             m_SaveIpFlag = Value
+            'The saved address (section "ucIpAddress", key: the control's name) is read once the flag is set.
+            If Value Then
+                Try
+                    Me.IpAddress = GetSetting(My.Application.Info.ProductName, "ucIpAddress", Me.Name, Me.IpAddress)
+                Catch ex As Exception
+                End Try
+            End If
         End Set
     End Property
 
@@ -32,6 +39,8 @@ Public Class ucIpAddress
 
             Try
                 NewIp = System.Net.IPAddress.Parse(Value)
+                'The four fields hold an IPv4 address alone.
+                If NewIp.AddressFamily <> System.Net.Sockets.AddressFamily.InterNetwork Then Exit Property
                 If m_IpAddress IsNot Nothing AndAlso NewIp IsNot Nothing AndAlso m_IpAddress.Equals(NewIp) Then Exit Property
 
                 Try
@@ -78,7 +87,7 @@ Public Class ucIpAddress
         Me.lblC.BackColor = Color.Transparent
 
         Try
-            Me.IpAddress = System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName)(0).ToString
+            Me.IpAddress = System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName).First(Function(a) a.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork).ToString
             If Me.m_SaveIpFlag = True Then
                 Try
                     Dim retVal As String = GetSetting(My.Application.Info.ProductName, "ucIpAddress", Me.Name, Me.IpAddress) 'Lesen des Registry-Eintrags
@@ -163,7 +172,7 @@ Public Class ucIpAddress
             End If
 
             If ip.Equals(System.Net.IPAddress.Parse(Me.IpAddress)) = False Then Me.IpAddress = ip.ToString
-            If Me.m_SaveIpFlag = True And Me.StartAktiv = False Then SaveSetting(My.Application.Info.ProductName, Me.Name, Me.Name, Me.IpAddress) 'Schreiben der Registry
+            If Me.m_SaveIpFlag = True And Me.StartAktiv = False Then SaveSetting(My.Application.Info.ProductName, "ucIpAddress", Me.Name, Me.IpAddress) 'Schreiben der Registry
 
         Catch ex As Exception
             If Me.Enabled = True Then
