@@ -44,6 +44,11 @@ Public Class JoystickComPortTests
                 Assert.Equal({128, 128}, {Dx.GetButtons()(2), Dx.GetButtons().Sum(Function(b) CInt(b))})
                 Dx.UnAllocateDevice()
                 Assert.False(Dx.IsAllocated)
+                'A stick that can no longer be read (its file held by another) is released, not a fault on every poll.
+                Dx.AllocateDevice()
+                Using Held As New IO.FileStream(StateFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                    Assert.True(Pump(Function() Not Dx.IsAllocated))
+                End Using
             End Sub)
     End Sub
 

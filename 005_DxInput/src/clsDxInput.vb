@@ -164,8 +164,8 @@ Public Class clsDxInput
     End Property
 
     ''' <summary>
-    ''' This follows the update timer, so it is False before allocation, after a failed open, and
-    ''' after UnAllocateDevice.
+    ''' This follows the update timer, so it is False before allocation, after a failed open, once
+    ''' the stick can no longer be read, and after UnAllocateDevice.
     ''' </summary>
     Public ReadOnly Property IsAllocated() As Boolean
         Get
@@ -207,8 +207,13 @@ Public Class clsDxInput
         Dim deviceList As DeviceList = Manager.GetDevices(DeviceType.Joystick, EnumDevicesFlags.AllDevices)
         Dim ok As Boolean
 
-        ' Only the first enumerated joystick is used.
-        deviceList.MoveNext()
+        ' A device opened before is released first.
+        UnAllocateDevice()
+        ' Only the first enumerated joystick is used. Without one the object stays unallocated.
+        If Not deviceList.MoveNext() Then
+            Me.m_PropertyList = New List(Of String)
+            Exit Sub
+        End If
         DevInfoJoystick = deviceList.Current
 
         Me.m_PropertyList = New List(Of String)
@@ -248,7 +253,9 @@ Public Class clsDxInput
             Me.m_PropertyList.Add("NumberButtons: " & Me.DevJoystick.Caps.NumberButtons)
             Me.m_PropertyList.Add("NumberPointOfViews: " & Me.DevJoystick.Caps.NumberPointOfViews)
 
-            ' The device is acquired before the timer starts, because every tick polls it.
+            ' The device is acquired before the timer starts, because every tick polls it. It
+            ' reports in the joystick format, which must be set before it is acquired.
+            Me.DevJoystick.SetDataFormat(DeviceDataFormat.Joystick)
             Me.DevJoystick.Acquire()
             ' Example: UShort.MaxValue is 65535.
             Me.MaxValue = UShort.MaxValue
@@ -266,8 +273,14 @@ Public Class clsDxInput
         Dim ArrPoV() As Integer = Nothing
 
 
-        Me.DevJoystick.Poll()
-        JoystickState = Me.DevJoystick.CurrentJoystickState
+        Try
+            Me.DevJoystick.Poll()
+            JoystickState = Me.DevJoystick.CurrentJoystickState
+        Catch ex As Exception
+            ' The stick was unplugged or can no longer be read: it is released.
+            UnAllocateDevice()
+            Exit Sub
+        End Try
 
         DoEvent = False
 

@@ -32,6 +32,10 @@ Namespace Microsoft.DirectX.DirectInput
         SetActuatorsOff = 32
     End Enum
 
+    Public Enum DeviceDataFormat As Integer
+        Joystick
+    End Enum
+
     ''' <summary>
     ''' Describes the one virtual joystick.
     ''' </summary>
@@ -221,6 +225,12 @@ Namespace Microsoft.DirectX.DirectInput
                 Return C
             End Get
         End Property
+
+        ''' <summary>
+        ''' The virtual stick always reports in the joystick format.
+        ''' </summary>
+        Public Sub SetDataFormat(ByVal Format As DeviceDataFormat)
+        End Sub
 
         Public Sub Acquire()
             Acquired = True
