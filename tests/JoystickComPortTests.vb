@@ -69,8 +69,8 @@ Public Class JoystickComPortTests
         Com.ComRequest(Lamp, clsComPort.DataRequestEnum.SetCurrentValue)
         Com.ComRequest(New clsComPort.TmcStructure(), clsComPort.DataRequestEnum.GetVersion)
         Com.ComRequest(New clsComPort.TmcStructure(), clsComPort.DataRequestEnum.GetState)
-        'A lamp is locked without a command of its own.
-        Assert.Equal({"[ID=1]T1V1" & vbCr & "[PAUSE=20][/ID=1]", "[ID=1]L150" & vbCr & "[PAUSE=20][/ID=1]", "Q", "S[PAUSE=100]"}, Sent.Skip(3))
+        'A lamp gets no speed or lock command: a T command would reach the motor of the same index.
+        Assert.Equal({"[ID=1]L150" & vbCr & "[PAUSE=20][/ID=1]", "Q", "S[PAUSE=100]"}, Sent.Skip(3))
         Sent.Clear()
         For Each Value As Integer In {100, 200}
             Motor.ValCurrent = Value
@@ -87,9 +87,31 @@ Public Class JoystickComPortTests
         Com.SendData("")
         Assert.True(Pump(Function() Buffer IsNot Nothing))
         Com.ExitActive = True
-        'The lamp's key is its ID alone, so its older speed block went too.
         Assert.Equal("[ID=0]T1V1" & vbCr & "[PAUSE=20][/ID=0][ID=0]T1P[PAUSE=80][/ID=0][ID=1]L150" & vbCr & "[PAUSE=20][/ID=1]QS[PAUSE=100]" &
                      "[ID=0]T1G100" & vbCr & "[PAUSE=20][/ID=0][ID=0]T1G200" & vbCr & "[PAUSE=20][/ID=0][ID=1]L160" & vbCr & "[PAUSE=20][/ID=1]", Buffer)
+    End Sub
+
+    <Fact>
+    Public Sub CommandsQueuedWhileTheSendThreadTrimsTheBufferAreKept()
+        Dim Com As New clsComPort
+        'The send thread reports the whole queue first, then what is left after each character it takes:
+        'what is left and what was taken make up all that was queued.
+        Dim Reports As Integer = 0, Total As Integer = 0
+        AddHandler Com.SendBufferDataEvent, Sub(Text)
+                                                Total = Text.Length + Reports
+                                                Reports += 1
+                                            End Sub
+        Com.SendData(New String("A"c, 20000))
+        Dim Queued As Integer = 0
+        Dim Until As DateTime = Now.AddMilliseconds(300)
+        Do While Now < Until
+            Com.SendData("Q")
+            Queued += 1
+        Loop
+        Dim Seen As Integer = Reports
+        Assert.True(Pump(Function() Reports > Seen + 1))
+        Com.ExitActive = True
+        Assert.Equal(20000 + Queued, Total)
     End Sub
 
     <Fact>

@@ -186,6 +186,11 @@ Public Class clsComPort
 	''' <remarks></remarks>
 	Private m_Message As String = ""
 	''' <summary>
+	''' Guards the send buffer, which the UI, the receive handler and the send thread change
+	''' </summary>
+	''' <remarks></remarks>
+	Private m_MessageLock As New Object
+	''' <summary>
 	''' The current Min value for a motor
 	''' </summary>
 	''' <remarks></remarks>
@@ -299,6 +304,8 @@ Public Class clsComPort
 			Case DataRequestEnum.SetAcceleration
 				
 			Case DataRequestEnum.SetSpeed
+				' A lamp has no speed: a T command would reach the motor with the same index.
+				If Tmc.DeviceType = TmcTypeEnum.Lamp Then Exit Select
 				Dim LoopComnd As String = "[ID={0:0}]T{1:0}V{2:0}" & ControlChars.Cr & "[PAUSE=20][/ID={0:0}]"
 				' Removes an older queued speed for this device, so only the newest waits to be
 				' sent.
@@ -312,8 +319,8 @@ Public Class clsComPort
 			Case DataRequestEnum.SetCurrentValue
 				' Runs the setup once per connection. LockParameters sets IsInitialized, which is
 				' written back through ByRef, and ClosePort clears it. The next SetCurrentValue
-				' after a reconnect therefore queues speed 1 and the lock command again before the
-				' value.
+				' after a reconnect therefore queues, for a motor, speed 1 and the lock command
+				' again before the value.
 				If Not Tmc.IsInitialized Then
 					'Init the device
 					Tmc.ValSpeed = 1
@@ -350,20 +357,22 @@ Public Class clsComPort
 	''' <param name="EndKey"></param>
 	''' <remarks></remarks>
 	Private Sub RemoveExistingCommand(ByVal StartKey As String, ByVal EndKey As String)
-		If m_Message Is Nothing Then m_Message = ""
-		Do
-			Dim idx As Integer = m_Message.LastIndexOf(StartKey)
-			' Keeps only the newest queued copy of a command: the last match at StartKey is left
-			' alone, and each earlier match is cut out up to its first EndKey. A match at position
-			' 0 with nothing before it ends the loop. Called before SendData appends, so at most
-			' the kept copy plus the new one are queued for that device.
-			If idx < 1 Then Exit Do
-			idx = m_Message.LastIndexOf(StartKey, idx - 1)
-			If idx < 0 Then Exit Do
-			Dim MaxIdx = m_Message.IndexOf(EndKey, idx)
-			If MaxIdx < idx Then Exit Do
-			m_Message = m_Message.Remove(idx, MaxIdx - idx + EndKey.Length)
-		Loop
+		SyncLock m_MessageLock
+			If m_Message Is Nothing Then m_Message = ""
+			Do
+				Dim idx As Integer = m_Message.LastIndexOf(StartKey)
+				' Keeps only the newest queued copy of a command: the last match at StartKey is left
+				' alone, and each earlier match is cut out up to its first EndKey. A match at position
+				' 0 with nothing before it ends the loop. Called before SendData appends, so at most
+				' the kept copy plus the new one are queued for that device.
+				If idx < 1 Then Exit Do
+				idx = m_Message.LastIndexOf(StartKey, idx - 1)
+				If idx < 0 Then Exit Do
+				Dim MaxIdx = m_Message.IndexOf(EndKey, idx)
+				If MaxIdx < idx Then Exit Do
+				m_Message = m_Message.Remove(idx, MaxIdx - idx + EndKey.Length)
+			Loop
+		End SyncLock
 	End Sub
 	''' <summary>
 	''' Removes a command from the Message buffer
@@ -462,7 +471,9 @@ Public Class clsComPort
 				ThreadSendData.Start()
 			End If
 		End If
-		m_Message &= Text
+		SyncLock m_MessageLock
+			m_Message &= Text
+		End SyncLock
 		RaiseEvent SendDataEvent(Text)
 	End Sub
 
@@ -540,7 +551,8 @@ Closed:
 			Connection = ConnectionStateEnum.Disconnected
 		End If
 		Try
-			If ThreadSendData IsNot Nothing Then ThreadSendData.Abort()
+			' A failed write closes the port from the send thread itself, which then ends on its own.
+			If ThreadSendData IsNot Nothing AndAlso ThreadSendData IsNot Thread.CurrentThread Then ThreadSendData.Abort()
 			ThreadSendData = Nothing
 		Catch ex As Exception
 			'No Meaning
@@ -684,14 +696,17 @@ Closed:
 				m_Com.Handshake = Com.Handshake
 				m_Com.ReceivedBytesThreshold = Com.ReceivedBytesThreshold
 				' Commands queued before the connection are dropped here.
-				m_Message = ""
+				SyncLock m_MessageLock
+					m_Message = ""
+				End SyncLock
 				' Once Connected, this handler reads through GetReceiveData instead of the search
-				' path.
+				' path. It is attached once, however often the port is connected.
+				RemoveHandler m_Com.DataReceived, AddressOf ComReceived
 				AddHandler m_Com.DataReceived, AddressOf ComReceived
 				m_Com.Open()
 				LastGoodPort = m_Com.PortName
 			Catch ex As Exception
-				System.Diagnostics.Debugger.Break()
+				RaiseEvent ErrorEvent(ex)
 			End Try
 			m_Connect = m_Com.IsOpen
 			If m_Connect Then
@@ -781,6 +796,8 @@ Closed:
 			If m_Com.PortName.Length = 0 OrElse m_Com.PortName = "COM0" Then
 				SearchLastCom = False
 				SearchDevice()
+				' The full scan now runs with its own window, and its tick reports the state.
+				Exit Sub
 			End If
 		End If
 
@@ -814,29 +831,34 @@ Closed:
 			If m_Message.Length > 0 Then
 				BufferChanged = True
 				' The buffer is sent one character per write with 10 ms between them. Bracket
-				' blocks are never written: "[PAUSE=n]" sleeps n ms, and the ID tags only mark
+				' blocks are never written: "[PAUSE=n]" waits n ms, and the ID tags only mark
 				' where a device command starts and ends. For "[ID=2]T1V1" & Cr &
 				' "[PAUSE=20][/ID=2]" the port gets T,1,V,1,Cr, then a 20 ms pause.
-				Wort = m_Message.Substring(0, 1)
-				idx = -1
-				'Remove the [xxxx=yyy] block
-				If Wort = "[" AndAlso m_Message.Contains("]") Then
-					idx2 = m_Message.IndexOf("]")
-					Block = m_Message.Substring(0, idx2 + 1)
-					m_Message = m_Message.Substring(idx2 + 1)
-					If Block.StartsWith("[PAUSE=") Then
-						Block = Block.Substring("[PAUSE=".Length)
-						Pause = System.Convert.ToInt32(Block.Substring(0, Block.Length - 1))
-						System.Threading.Thread.Sleep(Pause)
-						Continue Do
-					ElseIf Block.StartsWith("[ID=") Then
-						'Must be destroyed
-						Continue Do
-					ElseIf Block.StartsWith("[/ID=") Then
-						Continue Do
+				' The buffer is trimmed under its lock (released while a pause waits), so nothing
+				' queued meanwhile is lost; a connect may have emptied it since the test above.
+				SyncLock m_MessageLock
+					If m_Message.Length = 0 Then Continue Do
+					Wort = m_Message.Substring(0, 1)
+					idx = -1
+					'Remove the [xxxx=yyy] block
+					If Wort = "[" AndAlso m_Message.Contains("]") Then
+						idx2 = m_Message.IndexOf("]")
+						Block = m_Message.Substring(0, idx2 + 1)
+						m_Message = m_Message.Substring(idx2 + 1)
+						If Block.StartsWith("[PAUSE=") Then
+							Block = Block.Substring("[PAUSE=".Length)
+							Pause = System.Convert.ToInt32(Block.Substring(0, Block.Length - 1))
+							Monitor.Wait(m_MessageLock, Pause)
+							Continue Do
+						ElseIf Block.StartsWith("[ID=") Then
+							'Must be destroyed
+							Continue Do
+						ElseIf Block.StartsWith("[/ID=") Then
+							Continue Do
+						End If
 					End If
-				End If
-				m_Message = m_Message.Substring(1)
+					m_Message = m_Message.Substring(1)
+				End SyncLock
 				If m_Com.IsOpen Then
 					Try
 						m_Com.Write(Wort)
