@@ -117,7 +117,37 @@ Public Class WebUploadTests
             Names.Controls.Find("txtMin", True)(0).Text = "x"
             Names.NextFileName()
             Assert.Equal("cam001" & Year, Names.FileName)
+            'A mistyped placeholder (no slot 6) is left out instead of stopping the name.
+            Names.MultiFileNames = "cam {3:000}{6:}"
+            Names.NextFileName()
+            Assert.Equal("cam001", Names.FileName)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub UserNameAndPasswordWithReservedCharactersStayTheUserInfo()
+        Dim Url As New Uri(AsynchronousFtpUpLoader.UrlWithUserNameAndPassword("ftp://localhost/a.png", "cam@home", "p:w/d%1"))
+        Assert.Equal("localhost", Url.Host)
+        Assert.Equal("cam@home:p:w/d%1", Uri.UnescapeDataString(Url.UserInfo))
+    End Sub
+
+    <Fact>
+    Public Sub SaveFileWritesEveryByteOfAnArrayAndReportsIt()
+        Dim File As String = IO.Path.GetTempFileName
+        Dim Data As Object = New Byte() {1, 2, 3}
+        Assert.True(Out_WebUpload.TB.FileSystem.modFileSystem.SaveFile(File, Data))
+        Assert.Equal(New Byte() {1, 2, 3}, IO.File.ReadAllBytes(File))
+        IO.File.Delete(File)
+    End Sub
+
+    <Fact>
+    Public Sub APictureThatAnotherReaderHoldsOpenLoads()
+        Dim File As String = IO.Path.GetTempFileName
+        WhiteFrame.Save(File, Imaging.ImageFormat.Png)
+        Using Reader As New IO.FileStream(File, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            Assert.Equal(New Size(800, 600), Out_WebUpload.TB.Imaging.modImaging.LoadBitmapWithoutLock(File).Size)
+        End Using
+        IO.File.Delete(File)
     End Sub
 
     <Fact>

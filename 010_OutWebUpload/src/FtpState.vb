@@ -67,7 +67,7 @@ Public Class AsynchronousFtpUpLoader
     End Sub
 
     Public Shared Sub UpdateProgress(ByVal bytesRead As Long, ByVal bytesMaximum As Long)
-        m_prgBar.Value = CInt(bytesRead * (100 / bytesMaximum))
+        If bytesMaximum > 0 Then m_prgBar.Value = CInt(bytesRead * (100 / bytesMaximum))
     End Sub
 
     ' Ensure url construction only once is during allocation of ftp requests
@@ -77,7 +77,7 @@ Public Class AsynchronousFtpUpLoader
             UrlWithUserNameAndPassword = Url
         Else
             Dim rootUrlLocation As Integer = UrlWithUserNameAndPassword.IndexOf("://") + "://".Length
-            UrlWithUserNameAndPassword = Url.Substring(0, rootUrlLocation) & UserName & ":" & Password & "@" & Url.Substring(rootUrlLocation)
+            UrlWithUserNameAndPassword = Url.Substring(0, rootUrlLocation) & Uri.EscapeDataString(UserName) & ":" & Uri.EscapeDataString(Password) & "@" & Url.Substring(rootUrlLocation)
         End If
     End Function
 
@@ -173,6 +173,7 @@ Public Class AsynchronousFtpUpLoader
             state.Request.BeginGetResponse(New AsyncCallback(AddressOf EndGetResponseCallback), state)
         Catch e As Exception
             ' Return exception to the main application thread.'
+            If requestStream IsNot Nothing Then requestStream.Close()
             state.OperationException = e
             state.OperationComplete.Set()
             Return

@@ -45,7 +45,7 @@ Public Class clsFileUpload
                     urlWithUserNameAndPassword = Url
                 Else
                     Dim rootUrlLocation As Integer = urlWithUserNameAndPassword.IndexOf("://") + "://".Length
-                    urlWithUserNameAndPassword = Url.Substring(0, rootUrlLocation) & UserName & ":" & Password & "@" & Url.Substring(rootUrlLocation)
+                    urlWithUserNameAndPassword = Url.Substring(0, rootUrlLocation) & Uri.EscapeDataString(UserName) & ":" & Uri.EscapeDataString(Password) & "@" & Url.Substring(rootUrlLocation)
                 End If
                 LocalFtpWebRequest = CType(WebRequest.Create(New Uri(urlWithUserNameAndPassword)), FtpWebRequest)
                 LocalFtpWebRequest.Method = WebRequestMethods.Ftp.UploadFile
@@ -60,9 +60,11 @@ Public Class clsFileUpload
                 ws.Write(content, 0, content.Length)
             End Using
             LocalFtpWebResponse = CType(LocalFtpWebRequest.GetResponse(), FtpWebResponse)
+            LocalFtpWebResponse.Close()
 
         Catch ex As Exception
             SysTrayIcon.Icon = icoError
+            ErrorMessage = ex.Message
             Call AddLog("Error in clsFileUpload:UploadFile: " & ex.Message & " (url=" & Url & ")(file=" & LocalFile.FullName & ")")
             Return False
         End Try

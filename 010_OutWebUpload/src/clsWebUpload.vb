@@ -223,13 +223,14 @@ Public Class clsWebUpload
             ' A zero width or height in the size setting means the source size is kept.
             If NewSize.Width = 0 Or NewSize.Height = 0 Then NewSize = DstBitmap.Size
             ResizedBmp = New System.Drawing.Bitmap(NewSize.Width, NewSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+            ResizedBmp.Dispose()
             ResizedBmp = TB.Imaging.modImaging.CreateReScaledImage(DstBitmap, NewSize)
             If ResizedBmp Is Nothing Then Exit Function
 
-            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(ResizedBmp)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(ResizedBmp), StampFont As New System.Drawing.Font("Courier New", 12, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel), StampBrush As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(178, 128, 0, 0))
                 ' The 12-pixel font drawn 16 pixels above the bottom edge keeps the timestamp
                 ' inside the image. An alpha of 178 makes the dark red text partly transparent.
-                g.DrawString(Now.ToString, New System.Drawing.Font("Courier New", 12, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel), New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(178, 128, 0, 0)), 0, ResizedBmp.Height - 16)
+                g.DrawString(Now.ToString, StampFont, StampBrush, 0, ResizedBmp.Height - 16)
             End Using
 
             ' Extension must be one of these exact upper-case strings. Any other value writes no
@@ -251,7 +252,9 @@ Public Class clsWebUpload
 
             ' The preview is read back from the saved file, so it shows the encoded result and its
             ' real size.
+            Dim OldPreview As System.Drawing.Image = fImageSettings.picPreview.Image
             fImageSettings.picPreview.Image = TB.Imaging.modImaging.LoadBitmapWithoutLock(TempFile.FullName)
+            If OldPreview IsNot Nothing Then OldPreview.Dispose()
             If fImageSettings.picPreview.Visible Then fImageSettings.picPreview.Invalidate()
             ' A new FileInfo is created so that Length reflects the file just written. For 51200
             ' bytes the label shows "50 KB".
@@ -259,6 +262,7 @@ Public Class clsWebUpload
             fImageSettings.lblImageSizeValue.Text = fImageSettings.picPreview.Image.Width & "x" & fImageSettings.picPreview.Image.Height & ", " & CInt(TempFile.Length / 1024) & " KB"
         Catch ex As Exception
         End Try
+        If ResizedBmp IsNot Nothing Then ResizedBmp.Dispose()
 
         Try
             If My.Computer.Network.IsAvailable Then

@@ -7,6 +7,7 @@ Public Class frmDemo
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         PictureBox1.SizeMode = PictureBoxSizeMode.Normal
+        If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
         PictureBox1.Image = New Bitmap(800, 600)
         PictureBox1.Size = PictureBox1.Image.Size
         Using g As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -15,8 +16,10 @@ Public Class frmDemo
             g.DrawString("TESTIMAGE", Me.Font, Brushes.Black, 1, 1)
             For i As Integer = 0 To 255 Step 5
                 For k As Integer = 0 To 255 Step 5
-                    g.DrawLine(New Pen(Color.FromArgb(i, k, CSng(Rnd() * 255)), Rnd() * 3 + 2), i, k, 800 - k, 600 - i)
-                    g.DrawLine(New Pen(Color.FromArgb(i, k, CSng(Rnd() * 255)), Rnd() * 3 + 2), 800 - k, i, i, 600 - k)
+                    Using Pen1 As New Pen(Color.FromArgb(i, k, CSng(Rnd() * 255)), Rnd() * 3 + 2), Pen2 As New Pen(Color.FromArgb(i, k, CSng(Rnd() * 255)), Rnd() * 3 + 2)
+                        g.DrawLine(Pen1, i, k, 800 - k, 600 - i)
+                        g.DrawLine(Pen2, 800 - k, i, i, 600 - k)
+                    End Using
                 Next
             Next
 

@@ -141,7 +141,12 @@ Public Class frmFileNameConfigurator
             If StartIndex < 0 Then Exit Do
 
             ' add variables here
-            FormatString = String.Format(FormatString, "", Now, Now, m_ImageIndex, m_ComputerName, m_IpAddress)
+            ' A placeholder that cannot be filled in (a wrong slot or format) is left out.
+            Try
+                FormatString = String.Format(FormatString, "", Now, Now, m_ImageIndex, m_ComputerName, m_IpAddress)
+            Catch ex As FormatException
+                FormatString = ""
+            End Try
             StringParameter = StringParameter.Insert(StartIndex, FormatString)
 
         Loop

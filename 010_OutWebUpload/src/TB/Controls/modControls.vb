@@ -75,6 +75,7 @@ Public Module modControls
 				End If
 				' Nested calls omit ReturnAtFirstElement, so they collect every match.
 				If Not Retrieved Then MyGetControl(Control, Key, L)
+				If Retrieved Then Exit For
 			Next
 		End If
 

@@ -73,8 +73,8 @@ Public Module modFileSystem
 
             If length = -1 Then length = Len(NewData)
             If length = -1 Then length = Marshal.SizeOf(NewData)
-            If length = -1 Then length = Marshal.SizeOf(NewData(0)) * UBound(NewData)
-            If length = -1 Then length = UBound(NewData)
+            If length = -1 Then length = Marshal.SizeOf(NewData(0)) * (UBound(NewData) + 1)
+            If length = -1 Then length = UBound(NewData) + 1
             ' As a last resort, an UnmanagedMemoryStream is read into a byte array. Because
             ' NewData is ByRef, the caller's variable is replaced by that array.
             If length = -1 Then
@@ -96,6 +96,7 @@ Public Module modFileSystem
                 ptr = Marshal.AllocCoTaskMem(length)
                 Marshal.Copy(NewData, 0, ptr, length) 'Konvertiert in einen Pointer
                 Marshal.Copy(ptr, bArr, 0, length)   'Konvertiert wieder retour
+                Marshal.FreeCoTaskMem(ptr)
 
 
                 Dim fs As FileStream
@@ -107,6 +108,7 @@ Public Module modFileSystem
                 objWriter.Write(bArr)
                 objWriter.Close()
                 fs.Close()
+                dFunction = True
 
             End If
         End If
@@ -131,7 +133,7 @@ Public Module modFileSystem
         If Data Is Nothing Then
             Kill(DateiName)
         Else
-            Dim fs As FileStream = New FileStream(DateiName, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim fs As FileStream = New FileStream(DateiName, FileMode.Create, FileAccess.Write)
             Dim formatter As New Global.System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
             ' Data must be serializable, otherwise BinaryFormatter.Serialize throws.
             formatter.Serialize(fs, Data)

@@ -9,8 +9,11 @@ Public Module modImaging
     'Ladet Bitmaps ohne Sperre
     Public Function LoadBitmapWithoutLock(ByVal FileName As String) As Bitmap
         Dim out As Bitmap
-        Dim fs As New FileStream(FileName, FileMode.Open)
-        out = New Bitmap(fs)
+        Dim fs As New FileStream(FileName, FileMode.Open, FileAccess.Read)
+        ' GDI+ reads the image stream for the bitmap's lifetime, so it gets a copy in memory.
+        Dim ms As New MemoryStream
+        fs.CopyTo(ms)
+        out = New Bitmap(ms)
         fs.Close()
         LoadBitmapWithoutLock = out
     End Function
@@ -76,7 +79,7 @@ Public Module modImaging
         If SrcBm.Size = NewSize Then Return CType(SrcBm.Clone, Bitmap)
         ' The source pixel format is kept. Graphics.FromImage throws for indexed formats such as
         ' Format8bppIndexed.
-        Dim dstBm As New Bitmap(NewSize.Width, NewSize.Height, SrcBm.PixelFormat)
+        Dim dstBm As New Bitmap(Math.Max(1, NewSize.Width), Math.Max(1, NewSize.Height), SrcBm.PixelFormat)
         Dim g As Graphics = Graphics.FromImage(dstBm)
         Try
             Dim rc As New Rectangle(0, 0, SrcBm.Width, SrcBm.Height)
@@ -142,6 +145,15 @@ Public Module modImaging
         Return scanlinewidth
     End Function
 
+    'Keeps an array pinned while a bitmap points at its data
+    Private Class PinnedArray
+        Public Handle As GCHandle
+        Protected Overrides Sub Finalize()
+            Handle.Free()
+        End Sub
+    End Class
+    Private ReadOnly PinnedArrays As New Global.System.Runtime.CompilerServices.ConditionalWeakTable(Of Bitmap, PinnedArray)
+
     'Byte Array in Bitmap Data wandeln
     Public Function ArrayToBitmapData(ByVal ArrSrc() As Byte, ByVal ImageSize As Size, ByVal SourceArrayPixelFormat As PixelFormat, ByVal Stride As Integer, ByVal MakeACopy As Boolean) As Bitmap
         ' The copying path ignores Stride and uses the new bitmap's own stride.
@@ -155,7 +167,8 @@ Public Module modImaging
             Ptr = Handle.AddrOfPinnedObject()
             ' ArrSrc must hold Height*Stride bytes laid out in SourceArrayPixelFormat.
             out = New Bitmap(ImageSize.Width, ImageSize.Height, Stride, SourceArrayPixelFormat, Ptr)
-            Handle.Free()
+            ' The array stays pinned while the bitmap lives; the pin is freed once it is collected.
+            PinnedArrays.Add(out, New PinnedArray With {.Handle = Handle})
             Return out
         End If
     End Function
