@@ -8,10 +8,10 @@ Friend Class frmTimeMenu
         RefreshTime()
     End Sub
 
-    Public Sub SetTime(ByVal TotalMilliTicks As Long)
+    Public Sub SetTime(ByVal TotalTicks As Long)
         On Error Resume Next
         ' The argument is in 100 ns ticks; whole days are not shown.
-        Dim TimeTick As New TimeSpan(TotalMilliTicks)
+        Dim TimeTick As New TimeSpan(TotalTicks)
 
         ' Stops RefreshTime while the four boxes are filled, so the host gets no NewTime for each
         ' partly set value.
@@ -22,7 +22,7 @@ Friend Class frmTimeMenu
         txtMilliSeconds.Text = TimeTick.Milliseconds.ToString("000")
         SetFlag = False
         ' The set total is the one the host holds now; only an edit to another total is raised.
-        OldTicks = TotalMilliTicks
+        OldTicks = TotalTicks
     End Sub
 
     Private Sub RefreshTime()
