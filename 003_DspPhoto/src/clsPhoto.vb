@@ -278,16 +278,16 @@ Public Class clsPhoto
 
         End If
 
-        Dim t1 As TimeSpan
+        Dim TimeLeft As TimeSpan
         Dim Sec As Integer
         Dim FontSize As Single
         Dim xx, yy As Integer
         If m_DelayTimeTicks > 0 Then
-            t1 = NextPhotoDate.Subtract(Now)
+            TimeLeft = NextPhotoDate.Subtract(Now)
 
             ' CInt rounds to the nearest second, so 7.6 s shows 8, and 0 shows during the last
             ' half second before the shot.
-            Sec = CInt(t1.TotalSeconds)
+            Sec = CInt(TimeLeft.TotalSeconds)
 
             Try
 
