@@ -68,8 +68,8 @@ Public Class clsPhoto
             End If
 
 
-            value = Math.Max(CLng(1), (value))
-            value = Math.Min(Long.MaxValue, (value))
+            value = Math.Max(1, value)
+            value = Math.Min(Long.MaxValue, value)
             m_DelayTimeTicks = value
 
             fTimeMenu.SetTime(m_DelayTimeTicks)
