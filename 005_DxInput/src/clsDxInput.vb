@@ -20,7 +20,7 @@ Public Class clsDxInput
     Dim OldX As Integer
     Dim OldY As Integer
     Dim OldZ As Integer
-    Dim OldButtons() As Integer
+    Dim OldPointOfView() As Integer
 
 
     Public Function GetASlider() As Integer()
@@ -268,7 +268,7 @@ Public Class clsDxInput
             Exit Sub
         End If
         Dim JoystickState As JoystickState
-        Dim DoEvent As Boolean
+        Dim Moved As Boolean
         Dim positionNow As Integer
         Dim ArrPoV() As Integer = Nothing
 
@@ -282,12 +282,12 @@ Public Class clsDxInput
             Exit Sub
         End Try
 
-        DoEvent = False
+        Moved = False
 
-        If Not DoEvent Then
+        If Not Moved Then
             '   This is the most often changed entries
             If Me.OldX <> JoystickState.X Or Me.OldY <> JoystickState.Y Or OldZ <> JoystickState.Z Then
-                DoEvent = True
+                Moved = True
             End If
             ' The stored values are updated on every tick, so a change counts only once.
             Me.OldX = JoystickState.X
@@ -298,16 +298,16 @@ Public Class clsDxInput
 
         ' Point-of-view values are compared only when X, Y and Z did not change. Buttons are never
         ' compared, so a button press alone does not count as movement.
-        If Not DoEvent Then
+        If Not Moved Then
             Try
                 ArrPoV = JoystickState.GetPointOfView
                 ' Point-of-view values are compared only when the count matches the previous
                 ' reading. On the first reading there is nothing stored, so no change is seen.
-                If Not ArrPoV Is Nothing AndAlso Not Me.OldButtons Is Nothing AndAlso ArrPoV.Length = Me.OldButtons.Length Then
+                If Not ArrPoV Is Nothing AndAlso Not Me.OldPointOfView Is Nothing AndAlso ArrPoV.Length = Me.OldPointOfView.Length Then
                     For positionNow = 0 To ArrPoV.Length - 1
-                        If Me.OldButtons.Length >= positionNow Then
-                            If ArrPoV(positionNow) <> Me.OldButtons(positionNow) Then
-                                DoEvent = True
+                        If Me.OldPointOfView.Length >= positionNow Then
+                            If ArrPoV(positionNow) <> Me.OldPointOfView(positionNow) Then
+                                Moved = True
                             End If
                         End If
                     Next
@@ -315,14 +315,14 @@ Public Class clsDxInput
             Catch ex As Exception
             End Try
             If Not ArrPoV Is Nothing Then
-                ' OldButtons keeps the last point-of-view array for the next comparison.
-                Me.OldButtons = ArrPoV
+                ' OldPointOfView keeps the last point-of-view array for the next comparison.
+                Me.OldPointOfView = ArrPoV
             End If
 
         End If
 
 
-        If DoEvent Then
+        If Moved Then
             ' Movement puts polling back at 60 ms. Turning the no-signal timer off and on again
             ' restarts its count, so the 30 s idle period is measured from the latest movement.
             If Me.TimerUpdate.Interval <> 60 Then
@@ -336,7 +336,7 @@ Public Class clsDxInput
         ' The state is stored before the event is raised, so handlers read the new values through
         ' the properties.
         Me.m_JoystickData = JoystickState
-        ' This is raised on every tick, changed or not. DoEvent only chooses the poll rate.
+        ' This is raised on every tick, changed or not. Moved only chooses the poll rate.
         RaiseEvent OnJoystickEvent()
     End Sub
     ''' <summary>
