@@ -106,13 +106,13 @@ Public Class frmDemo
     Private Sub cDxInput_OnJoystickEvent() Handles cDxInput.OnJoystickEvent
         Dim lstControls As New List(Of Control)
         Dim Buttons(255) As Byte
-        Dim bButtonPlus, bButtonMin, bButtonSel As Integer
+        Dim MotorXButton, MotorYButton, LampButton As Integer
         Dim trckBar As TrackBar
         Dim bMovement As Boolean
 
-        bButtonPlus = -1
-        bButtonMin = -1
-        bButtonSel = -1
+        MotorXButton = -1
+        MotorYButton = -1
+        LampButton = -1
         bMovement = True
 
         If Not cDxInput.IsAllocated Then Exit Sub
@@ -121,12 +121,12 @@ Public Class frmDemo
 
         ' Buttons 0-2 force sliders 0-2 to 0 and buttons 3-5 force them to Maximum. The later
         ' checks win if both buttons of a pair are pressed.
-        If Convert.ToBoolean(Buttons(0)) Then bButtonPlus = 0
-        If Convert.ToBoolean(Buttons(1)) Then bButtonMin = 0
-        If Convert.ToBoolean(Buttons(2)) Then bButtonSel = 0
-        If Convert.ToBoolean(Buttons(3)) Then bButtonPlus = 1
-        If Convert.ToBoolean(Buttons(4)) Then bButtonMin = 1
-        If Convert.ToBoolean(Buttons(5)) Then bButtonSel = 1
+        If Convert.ToBoolean(Buttons(0)) Then MotorXButton = 0
+        If Convert.ToBoolean(Buttons(1)) Then MotorYButton = 0
+        If Convert.ToBoolean(Buttons(2)) Then LampButton = 0
+        If Convert.ToBoolean(Buttons(3)) Then MotorXButton = 1
+        If Convert.ToBoolean(Buttons(4)) Then MotorYButton = 1
+        If Convert.ToBoolean(Buttons(5)) Then LampButton = 1
 
 
         If ComPort.TB.Controls.modControls.MyGetControl(gbTmcs, "trckBar*", lstControls, False) Then
@@ -140,18 +140,18 @@ Public Class frmDemo
                         Case 0
                             ' Scales the axis onto the slider. Example: Y = 32767, MaxValue =
                             ' 65535, Maximum = 100 gives 49.99, stored as 50.
-                            If bButtonPlus = -1 Then trckBar.Value = cDxInput.Y / cDxInput.MaxValue * trckBar.Maximum
-                            If bButtonPlus = 0 Then trckBar.Value = 0 * trckBar.Maximum
-                            If bButtonPlus = 1 Then trckBar.Value = 1 * trckBar.Maximum
+                            If MotorXButton = -1 Then trckBar.Value = cDxInput.Y / cDxInput.MaxValue * trckBar.Maximum
+                            If MotorXButton = 0 Then trckBar.Value = 0 * trckBar.Maximum
+                            If MotorXButton = 1 Then trckBar.Value = 1 * trckBar.Maximum
                         Case 1
-                            If bButtonMin = -1 Then trckBar.Value = cDxInput.X / cDxInput.MaxValue * trckBar.Maximum
-                            If bButtonMin = 0 Then trckBar.Value = 0 * trckBar.Maximum
-                            If bButtonMin = 1 Then trckBar.Value = 1 * trckBar.Maximum
+                            If MotorYButton = -1 Then trckBar.Value = cDxInput.X / cDxInput.MaxValue * trckBar.Maximum
+                            If MotorYButton = 0 Then trckBar.Value = 0 * trckBar.Maximum
+                            If MotorYButton = 1 Then trckBar.Value = 1 * trckBar.Maximum
                         Case 2
                             ' This axis is inverted: Z = MaxValue puts the slider at 0.
-                            If bButtonSel = -1 Then trckBar.Value = (cDxInput.MaxValue - cDxInput.Z) / cDxInput.MaxValue * trckBar.Maximum
-                            If bButtonSel = 0 Then trckBar.Value = 0 * trckBar.Maximum
-                            If bButtonSel = 1 Then trckBar.Value = 1 * trckBar.Maximum
+                            If LampButton = -1 Then trckBar.Value = (cDxInput.MaxValue - cDxInput.Z) / cDxInput.MaxValue * trckBar.Maximum
+                            If LampButton = 0 Then trckBar.Value = 0 * trckBar.Maximum
+                            If LampButton = 1 Then trckBar.Value = 1 * trckBar.Maximum
 
 
                     End Select
