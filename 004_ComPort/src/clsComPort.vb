@@ -618,11 +618,11 @@ Closed:
 		' DataReceived is raised on a thread other than the UI thread. The flag lets the search
 		' timer wait while a reply is being handled.
 		InCommingDataActive = True
-		Dim m_sender As SerialPort = CType(sender, SerialPort)
+		Dim SenderPort As SerialPort = CType(sender, SerialPort)
 		If Connection = ConnectionStateEnum.Connected Then
-			GetReceiveData(m_sender)
+			GetReceiveData(SenderPort)
 		Else
-			CheckIfDeviceIsOk(m_sender)
+			CheckIfDeviceIsOk(SenderPort)
 		End If
 		InCommingDataActive = False
 	End Sub
