@@ -726,7 +726,6 @@ Closed:
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Private Function ConnectTo(ByRef Com As SerialPort, ByVal ComName As String) As Boolean
-		Dim MsgBack As String
 		' Each step runs only if all earlier steps worked, and only the first exception is
 		' reported.
 		Dim ex As Exception = Nothing
@@ -820,7 +819,7 @@ Closed:
 	Private Sub ThreadingSendData()
 		Dim Block As String
 		Dim Pause As Integer
-		Dim idx, idx2 As Integer
+		Dim idx2 As Integer
 		Dim BufferChanged As Boolean
 		Dim Wort As String
 		' This thread raises SendBufferDataEvent, so Windows Forms handlers must marshal to the UI
@@ -839,7 +838,6 @@ Closed:
 				SyncLock m_MessageLock
 					If m_Message.Length = 0 Then Continue Do
 					Wort = m_Message.Substring(0, 1)
-					idx = -1
 					'Remove the [xxxx=yyy] block
 					If Wort = "[" AndAlso m_Message.Contains("]") Then
 						idx2 = m_Message.IndexOf("]")
