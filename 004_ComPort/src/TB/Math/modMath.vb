@@ -136,7 +136,7 @@ Public Module modMath
 	''' Bsp: "123.456 kHz" ergibt 123456, "12 MHz" ergibt 12000000, "0.5" ergibt 0.5
 	''' </summary>
 	Public Function kHzMhzToHz(ValueString As String) As Single
-		Dim Index As Short, StringValue As Single = 0, Suffix As String = ""
+		Dim Index As Short, SingleValue As Single = 0, Suffix As String = ""
 
 		' Scans from the end for the last digit, and everything after it is the suffix. For
 		' "123.456 kHz" the digit is at 7, the suffix is " kHz" and Val("123.456") = 123.456.
@@ -145,7 +145,7 @@ Public Module modMath
 				Suffix = Mid(ValueString, Index + 1)
 				' Val always reads "." as the decimal separator and stops at the first character
 				' it cannot parse.
-				StringValue = Val(Left(ValueString, Index))
+				SingleValue = Val(Left(ValueString, Index))
 				Exit For
 			End If
 		Next
@@ -153,15 +153,15 @@ Public Module modMath
 		' and a string without any digit returns 0.
 		Select Case Trim(Suffix)
 			Case "Hz"
-				StringValue = StringValue
+				SingleValue = SingleValue
 			Case "kHz"
-				StringValue = StringValue * 1000
+				SingleValue = SingleValue * 1000
 			Case "MHz"
-				StringValue = StringValue * 1000000
+				SingleValue = SingleValue * 1000000
 			Case "GHz"
-				StringValue = StringValue * 1000000000
+				SingleValue = SingleValue * 1000000000
 		End Select
-		Return StringValue
+		Return SingleValue
 	End Function
 
 	Public Function myTrim(ByVal Val As Integer, ByVal Min As Byte, ByVal Max As Byte) As Byte
