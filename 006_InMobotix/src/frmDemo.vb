@@ -103,7 +103,7 @@ Partial Public Class frmDemo
         Dim hBmp As IntPtr
         Dim hDC As IntPtr
         Dim newDC As IntPtr
-        Dim SRCCOPY As IntPtr
+        Dim hOldBitmap As IntPtr
         If ImageRectangle.Width <= 0 OrElse ImageRectangle.Height <= 0 Then Exit Sub
         hwnd = Me.Handle
         hwnd = WebBrowser.Handle
@@ -115,9 +115,9 @@ Partial Public Class frmDemo
         ReleaseDC(hwnd, hDC)
         ' SelectObject returns the object it replaces, kept here so it can be selected back once
         ' WM_PRINT has drawn into hBmp.
-        SRCCOPY = SelectObject(newDC, hBmp)
+        hOldBitmap = SelectObject(newDC, hBmp)
         SendMessage(hwnd, WM_PRINT, newDC, PRF_CLIENT Or PRF_CHILDREN)
-        SelectObject(newDC, SRCCOPY)
+        SelectObject(newDC, hOldBitmap)
         DeleteDC(newDC)
 
         source = Bitmap.FromHbitmap(hBmp)
