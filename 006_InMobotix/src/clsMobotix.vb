@@ -425,7 +425,6 @@ Public Class clsMobotix
 
         Dim ImgSize As Size = ImgSrc.Size
         Dim Bm As Bitmap
-        Dim PixelBytes As Integer = BytesInPixelFormat(PixelFormat)
         Bm = ImgSrc
         ' The bits are locked in the source image's own format, so no pixel conversion takes
         ' place.
