@@ -6,7 +6,7 @@ Public Class frmDemo
     ''' </summary>
     Private WithEvents cTestBildGenerator As New clsTestBildGenerator
 
-    Private Sub frmTestbild_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDemo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.cTestBildGenerator.ConnectToCamera("")
         Me.cTestBildGenerator.Play = True
     End Sub

@@ -63,7 +63,7 @@ Public Class frmTestBildFormat
 
 #End Region
 
-    Private Sub frmTestbildProperties_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmTestBildFormat_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Hides the form instead of closing it, so the instance and its settings are kept. A form
         ' that is already hidden, or closed by the application's exit, its owner or the system, closes normally.
         If Me.Visible = True AndAlso e.CloseReason = CloseReason.UserClosing Then
@@ -72,7 +72,7 @@ Public Class frmTestBildFormat
         End If
     End Sub
 
-    Private Sub frmTestbildProperties_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmTestBildFormat_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 
