@@ -25,8 +25,8 @@ Partial Class frmDemo
         Me.components = New System.ComponentModel.Container()
         Me.pic = New System.Windows.Forms.PictureBox()
         Me.TimerGenerate = New System.Windows.Forms.Timer(Me.components)
-        Me.Button1 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.btnInput = New System.Windows.Forms.Button()
+        Me.btnFormat = New System.Windows.Forms.Button()
         CType(Me.pic, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -39,31 +39,31 @@ Partial Class frmDemo
         Me.pic.TabIndex = 0
         Me.pic.TabStop = False
         '
-        'Button1
+        'btnInput
         '
-        Me.Button1.Location = New System.Drawing.Point(30, 12)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
-        Me.Button1.TabIndex = 1
-        Me.Button1.Text = "Input"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnInput.Location = New System.Drawing.Point(30, 12)
+        Me.btnInput.Name = "btnInput"
+        Me.btnInput.Size = New System.Drawing.Size(75, 23)
+        Me.btnInput.TabIndex = 1
+        Me.btnInput.Text = "Input"
+        Me.btnInput.UseVisualStyleBackColor = True
         '
-        'Button2
+        'btnFormat
         '
-        Me.Button2.Location = New System.Drawing.Point(111, 12)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
-        Me.Button2.TabIndex = 2
-        Me.Button2.Text = "Format"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.btnFormat.Location = New System.Drawing.Point(111, 12)
+        Me.btnFormat.Name = "btnFormat"
+        Me.btnFormat.Size = New System.Drawing.Size(75, 23)
+        Me.btnFormat.TabIndex = 2
+        Me.btnFormat.Text = "Format"
+        Me.btnFormat.UseVisualStyleBackColor = True
         '
         'frmDemo
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(738, 380)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnFormat)
+        Me.Controls.Add(Me.btnInput)
         Me.Controls.Add(Me.pic)
         Me.Name = "frmDemo"
         Me.Text = "Testbild Generator"
@@ -74,7 +74,7 @@ Partial Class frmDemo
     End Sub
     Friend WithEvents pic As System.Windows.Forms.PictureBox
     Friend WithEvents TimerGenerate As System.Windows.Forms.Timer
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents btnInput As System.Windows.Forms.Button
+    Friend WithEvents btnFormat As System.Windows.Forms.Button
 
 End Class

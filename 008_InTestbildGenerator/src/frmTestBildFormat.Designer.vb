@@ -37,7 +37,7 @@ Partial Class frmTestBildFormat
         Me.trackBarFpsTime = New System.Windows.Forms.TrackBar()
         Me.lblFps = New System.Windows.Forms.Label()
         Me.lblFpsTime = New System.Windows.Forms.Label()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.gbOptions = New System.Windows.Forms.GroupBox()
         Me.chkMemoryOption = New System.Windows.Forms.CheckBox()
         Me.gbBpp = New System.Windows.Forms.GroupBox()
         Me.rb32Bpp = New System.Windows.Forms.RadioButton()
@@ -48,7 +48,7 @@ Partial Class frmTestBildFormat
         Me.gbFramerate.SuspendLayout()
         CType(Me.trackBarFps, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.trackBarFpsTime, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.GroupBox1.SuspendLayout()
+        Me.gbOptions.SuspendLayout()
         Me.gbBpp.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -206,15 +206,15 @@ Partial Class frmTestBildFormat
         Me.lblFpsTime.TabIndex = 6
         Me.lblFpsTime.Text = "Time"
         '
-        'GroupBox1
+        'gbOptions
         '
-        Me.GroupBox1.Controls.Add(Me.chkMemoryOption)
-        Me.GroupBox1.Location = New System.Drawing.Point(12, 227)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(286, 59)
-        Me.GroupBox1.TabIndex = 7
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Options"
+        Me.gbOptions.Controls.Add(Me.chkMemoryOption)
+        Me.gbOptions.Location = New System.Drawing.Point(12, 227)
+        Me.gbOptions.Name = "gbOptions"
+        Me.gbOptions.Size = New System.Drawing.Size(286, 59)
+        Me.gbOptions.TabIndex = 7
+        Me.gbOptions.TabStop = False
+        Me.gbOptions.Text = "Options"
         '
         'chkMemoryOption
         '
@@ -265,7 +265,7 @@ Partial Class frmTestBildFormat
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(311, 297)
         Me.Controls.Add(Me.gbBpp)
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.gbOptions)
         Me.Controls.Add(Me.gbFramerate)
         Me.Controls.Add(Me.gpFormat)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
@@ -280,8 +280,8 @@ Partial Class frmTestBildFormat
         Me.gbFramerate.PerformLayout()
         CType(Me.trackBarFps, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.trackBarFpsTime, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.gbOptions.ResumeLayout(False)
+        Me.gbOptions.PerformLayout()
         Me.gbBpp.ResumeLayout(False)
         Me.gbBpp.PerformLayout()
         Me.ResumeLayout(False)
@@ -301,7 +301,7 @@ Partial Class frmTestBildFormat
     Friend WithEvents txtFps As System.Windows.Forms.TextBox
     Friend WithEvents trackBarFps As System.Windows.Forms.TrackBar
     Friend WithEvents lblFps As System.Windows.Forms.Label
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents gbOptions As System.Windows.Forms.GroupBox
     Friend WithEvents chkMemoryOption As System.Windows.Forms.CheckBox
     Friend WithEvents gbBpp As System.Windows.Forms.GroupBox
     Friend WithEvents rb32Bpp As System.Windows.Forms.RadioButton
