@@ -237,13 +237,13 @@ Partial Public Class clsTestBildGenerator
 
 
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
-        Dim StrHalbeBreit As Single = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, 4)
+        Dim StrBreit As Single = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, 4)
         m_GrabTime = Now.Subtract(m_FpsOldDate).TotalMilliseconds
         m_FpsOldDate = Now
         s1 = Now.Ticks
-        StrHalbeBreit = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
+        StrBreit = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
     End Sub
 
     Private Sub TestBildDefault(ByRef gr As Graphics, S As Size, Gridsize As Integer)
@@ -419,13 +419,13 @@ Partial Public Class clsTestBildGenerator
 
         'Fpsberechnung
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
-        Dim StrHalbeBreit As Double = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, 4)
+        Dim StrBreit As Double = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, 4)
         m_GrabTime = Now.Subtract(m_FpsOldDate).TotalMilliseconds
         m_FpsOldDate = Now
         s1 = Now.Ticks
-        StrHalbeBreit = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
+        StrBreit = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
 
     End Sub
 
