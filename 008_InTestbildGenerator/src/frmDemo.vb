@@ -25,20 +25,19 @@ Public Class frmDemo
         ' Without frame data the picture box gets Nothing and shows no image.
         If ArrSrc Is Nothing Then Return img
 
-        Dim with_1 As System.Drawing.Size = ImageSize
         bmd = Nothing
         'DIB anlegen 
         Try
-            img = New Bitmap(CInt(with_1.Width), CInt(with_1.Height), Imaging.PixelFormat.Format24bppRgb)
+            img = New Bitmap(CInt(ImageSize.Width), CInt(ImageSize.Height), Imaging.PixelFormat.Format24bppRgb)
         Catch ex As Exception
-            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(with_1.Width) & "x" & CStr(with_1.Height)
+            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(ImageSize.Width) & "x" & CStr(ImageSize.Height)
         End Try
         'Stride berechnen (Zeile in Pixel * Größe Pixelformat) 
         Dim BytesInPixel As Integer = BytesInPixelFormat(PixelFormat)
         Try
-            bmd = img.LockBits(New Rectangle(0, 0, CInt(with_1.Width), CInt(with_1.Height)), Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format24bppRgb)
+            bmd = img.LockBits(New Rectangle(0, 0, CInt(ImageSize.Width), CInt(ImageSize.Height)), Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format24bppRgb)
         Catch ex As Exception
-            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(with_1.Width) & "x" & CStr(with_1.Height)
+            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(ImageSize.Width) & "x" & CStr(ImageSize.Height)
         End Try
         ' Where the bitmap could not be made or locked, the picture box gets Nothing and shows no image.
         If bmd Is Nothing Then Return Nothing
@@ -47,7 +46,7 @@ Public Class frmDemo
         ' Stride is each row rounded up to a multiple of 4 bytes, so the copy length includes row
         ' padding. Example: 10 pixels at 3 bytes give 30, padded to 32; with 5 rows, 160 bytes are
         ' copied.
-        Dim iLength As Integer = Stride * with_1.Height
+        Dim iLength As Integer = Stride * ImageSize.Height
 
         If ArrSrc.Length < iLength Then
             ' A short source is padded with zero bytes so Marshal.Copy never reads past its end;
