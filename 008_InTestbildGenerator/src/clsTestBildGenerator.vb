@@ -230,8 +230,7 @@ Partial Public Class clsTestBildGenerator
         Next
         P.Dispose()
 
-        Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
-        Dim SolidBrush As New SolidBrush(RightGrayColorE)
+        Dim SolidBrush As New SolidBrush(RightGrayColor)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
         SolidBrush.Dispose()
 
@@ -408,12 +407,9 @@ Partial Public Class clsTestBildGenerator
             End Using
             bg.SmoothingMode = Drawing2D.SmoothingMode.None
         End Using
-        Using GPa = New Drawing2D.GraphicsPath
-            gr.DrawImage(Bm, NewRect)
-        End Using
+        gr.DrawImage(Bm, NewRect)
         Bm.Dispose()
-        Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
-        Dim SolidBrush As New SolidBrush(RightGrayColorE)
+        Dim SolidBrush As New SolidBrush(RightGrayColor)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
         SolidBrush.Dispose()
 
