@@ -429,7 +429,7 @@ Partial Public Class clsTestBildGenerator
         Dim mask As Byte = &H80 '10000000
         Dim bit As String = ""
         For s As Integer = 1 To 8
-            If (CInt(inByte) And mask) = mask Then
+            If (inByte And mask) = mask Then
                 bit &= "1"
             Else
                 bit &= "0"

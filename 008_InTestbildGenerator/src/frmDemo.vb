@@ -28,16 +28,16 @@ Public Class frmDemo
         bmd = Nothing
         'DIB anlegen 
         Try
-            img = New Bitmap(CInt(ImageSize.Width), CInt(ImageSize.Height), Imaging.PixelFormat.Format24bppRgb)
+            img = New Bitmap(ImageSize.Width, ImageSize.Height, Imaging.PixelFormat.Format24bppRgb)
         Catch ex As Exception
-            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(ImageSize.Width) & "x" & CStr(ImageSize.Height)
+            ErrorMessage = ex.Message & vbNewLine & "Image: " & ImageSize.Width & "x" & ImageSize.Height
         End Try
         'Stride berechnen (Zeile in Pixel * Größe Pixelformat) 
         Dim BytesInPixel As Integer = BytesInPixelFormat(PixelFormat)
         Try
-            bmd = img.LockBits(New Rectangle(0, 0, CInt(ImageSize.Width), CInt(ImageSize.Height)), Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format24bppRgb)
+            bmd = img.LockBits(New Rectangle(0, 0, ImageSize.Width, ImageSize.Height), Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format24bppRgb)
         Catch ex As Exception
-            ErrorMessage = ex.Message & vbNewLine & "Image: " & CStr(ImageSize.Width) & "x" & CStr(ImageSize.Height)
+            ErrorMessage = ex.Message & vbNewLine & "Image: " & ImageSize.Width & "x" & ImageSize.Height
         End Try
         ' Where the bitmap could not be made or locked, the picture box gets Nothing and shows no image.
         If bmd Is Nothing Then Return Nothing
