@@ -230,20 +230,19 @@ Partial Public Class clsTestBildGenerator
         Next
         P.Dispose()
 
-        Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
-        Dim SolidBrush As New SolidBrush(RightGrayColorE)
+        Dim SolidBrush As New SolidBrush(RightGrayColor)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
         SolidBrush.Dispose()
 
 
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
-        Dim StrHalbeBreit As Single = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, 4)
+        Dim StrBreit As Single = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, 4)
         m_GrabTime = Now.Subtract(m_FpsOldDate).TotalMilliseconds
         m_FpsOldDate = Now
         s1 = Now.Ticks
-        StrHalbeBreit = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
+        StrBreit = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
     End Sub
 
     Private Sub TestBildDefault(ByRef gr As Graphics, S As Size, Gridsize As Integer)
@@ -408,24 +407,21 @@ Partial Public Class clsTestBildGenerator
             End Using
             bg.SmoothingMode = Drawing2D.SmoothingMode.None
         End Using
-        Using GPa = New Drawing2D.GraphicsPath
-            gr.DrawImage(Bm, NewRect)
-        End Using
+        gr.DrawImage(Bm, NewRect)
         Bm.Dispose()
-        Dim RightGrayColorE As Color = Color.FromArgb(162, 162, 162)
-        Dim SolidBrush As New SolidBrush(RightGrayColorE)
+        Dim SolidBrush As New SolidBrush(RightGrayColor)
         gr.FillRectangle(SolidBrush, Rectangle.FromLTRB(CInt(m_LocalBitmap.Width / 2 - Gridsize * 8 + 1), 1, CInt(m_LocalBitmap.Width / 2 + Gridsize * 8 - 1), Gridsize * 4 - 1))
         SolidBrush.Dispose()
 
         'Fpsberechnung
         Dim s1 As String = (Now.Subtract(m_FpsOldDate).TotalMilliseconds) & "ms"
-        Dim StrHalbeBreit As Double = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, 4)
+        Dim StrBreit As Double = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, 4)
         m_GrabTime = Now.Subtract(m_FpsOldDate).TotalMilliseconds
         m_FpsOldDate = Now
         s1 = Now.Ticks
-        StrHalbeBreit = gr.MeasureString(s1, Fnt).Width
-        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrHalbeBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
+        StrBreit = gr.MeasureString(s1, Fnt).Width
+        gr.DrawString(s1, Fnt, Brushes.Black, (m_LocalBitmap.Width - StrBreit) / 2, gr.MeasureString(s1, Fnt).Height + 4)
 
     End Sub
 
@@ -433,7 +429,7 @@ Partial Public Class clsTestBildGenerator
         Dim mask As Byte = &H80 '10000000
         Dim bit As String = ""
         For s As Integer = 1 To 8
-            If (CInt(inByte) And mask) = mask Then
+            If (inByte And mask) = mask Then
                 bit &= "1"
             Else
                 bit &= "0"
