@@ -90,8 +90,7 @@ Public Class ucIpAddress
             Me.IpAddress = System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName).First(Function(a) a.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork).ToString
             If Me.m_SaveIpFlag = True Then
                 Try
-                    Dim retVal As String = GetSetting(My.Application.Info.ProductName, "ucIpAddress", Me.Name, Me.IpAddress) 'Lesen des Registry-Eintrags
-                    Me.IpAddress = retVal
+                    Me.IpAddress = GetSetting(My.Application.Info.ProductName, "ucIpAddress", Me.Name, Me.IpAddress) 'Lesen des Registry-Eintrags
                 Catch ex As Exception
                 End Try
             End If
