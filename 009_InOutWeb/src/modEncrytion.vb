@@ -20,7 +20,7 @@ Module modEncrytion
 
         If OptionFlag = 0 Or OptionFlag = 2 Then
             If OptionFlag = 2 Then C = Wort
-            C = EncodeToMD5(C)
+            C = EncryptAes(C)
         End If
 
         Return C
@@ -33,7 +33,7 @@ Module modEncrytion
         Dim I As Integer
 
         If OptionFlag = 0 Or OptionFlag = 2 Then
-            Wort = DecodeFromMD5(Wort)
+            Wort = DecryptAes(Wort)
         End If
 
         If OptionFlag = 0 Or OptionFlag = 1 Then
@@ -56,7 +56,7 @@ Module modEncrytion
 
 #Region " Private Functions "
 
-    Private Function EncodeToMD5(ByVal Wort As String) As String
+    Private Function EncryptAes(ByVal Wort As String) As String
 
 
         'Declare the RijndaelManaged object
@@ -100,14 +100,14 @@ Module modEncrytion
 
         encrypted = mstream.ToArray()
 
-        EncodeToMD5 = Convert.ToBase64String(encrypted)
+        EncryptAes = Convert.ToBase64String(encrypted)
 
         cryptStream.Close()
         aesAlg.Clear()
 
     End Function
 
-    Private Function DecodeFromMD5(ByVal Wort As String) As String
+    Private Function DecryptAes(ByVal Wort As String) As String
 
 
         'Declare the RijndaelManaged object
