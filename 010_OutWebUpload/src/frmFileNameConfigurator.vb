@@ -118,7 +118,6 @@ Public Class frmFileNameConfigurator
     ''' address; slot 0 is an empty string. For example, "cam_{3:000}" with index 7 gives "cam_007".
     ''' </summary>
     Public Sub NextFileName()
-        Dim FinalString As String
         Dim FormatString As String
         Dim StartIndex As Int32
         Dim Keys As String

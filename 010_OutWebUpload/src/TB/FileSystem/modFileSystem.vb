@@ -48,7 +48,6 @@ Public Module modFileSystem
         Dim ptr As IntPtr
 
         Dim dFunction As Boolean
-        Dim xFunction As String = ""
 
         length = -1
 

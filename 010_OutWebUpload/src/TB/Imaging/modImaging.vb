@@ -108,7 +108,6 @@ Public Module modImaging
         Dim bmData As BitmapData
         Dim lBufsize As Integer
         Dim Size As Size = bmSrc.Size
-        Dim PixelBytes As Integer = BytesInPixelFormat(NeededDestinationPixelFormat)
         ' Conversion draws onto a new bitmap of the requested format. The caller's bitmap is not
         ' modified.
         If NeededDestinationPixelFormat <> bmSrc.PixelFormat Then
@@ -178,9 +177,7 @@ Public Module modImaging
         Dim bmData As BitmapData
         Dim Size As Size = ImageSize
         out = New Bitmap(Size.Width, Size.Height, SourceArrayPixelFormat)
-        Dim PixelBytes As Integer = BytesInPixelFormat(SourceArrayPixelFormat)
         bmData = out.LockBits(New Rectangle(0, 0, Size.Width, Size.Height), ImageLockMode.WriteOnly, SourceArrayPixelFormat)
-        Dim scanlinewidth As Integer = GetScanline(Size, SourceArrayPixelFormat)
         Dim lBufsize As Integer = Size.Height * bmData.Stride
         ' A shorter array copies nothing, and the bitmap is returned without the source pixels.
         If ArrSrc.Length >= lBufsize Then
