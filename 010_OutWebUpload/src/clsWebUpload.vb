@@ -222,8 +222,6 @@ Public Class clsWebUpload
             Dim NewSize As System.Drawing.Size = fImageSettings.ImageSize
             ' A zero width or height in the size setting means the source size is kept.
             If NewSize.Width = 0 Or NewSize.Height = 0 Then NewSize = DstBitmap.Size
-            ResizedBmp = New System.Drawing.Bitmap(NewSize.Width, NewSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-            ResizedBmp.Dispose()
             ResizedBmp = TB.Imaging.modImaging.CreateReScaledImage(DstBitmap, NewSize)
             If ResizedBmp Is Nothing Then Exit Function
 
