@@ -83,7 +83,6 @@ Public Class AsynchronousFtpUpLoader
 
     ' Initiate the file upload from the ftp root
     Public Shared Sub Upload(ByVal fi As FileInfo, ByVal Url As String, ByVal UserName As String, ByVal Password As String, ByVal lblStatus As Label, ByVal prgBar As ProgressBar)
-        lblStatus = lblStatus
         fileLength = fi.Length
         ' Update the user interface and inform user of upload progress'
         m_lblStatus = lblStatus
