@@ -145,22 +145,22 @@ Public Class AsynchronousFtpUpLoader
 
             Dim buffer(BufferSize - 1) As Byte
             Dim bytesRead As Integer = 0
-            Dim tmp As Integer = 0 'octets traites
+            Dim bytesSent As Integer = 0 'octets traites
 
             ' Load the stream directly'
             Using fs As FileStream = File.OpenRead(state.FileName)
                 Do
                     bytesRead = fs.Read(buffer, 0, BufferSize)
                     requestStream.Write(buffer, 0, bytesRead)
-                    tmp += bytesRead
+                    bytesSent += bytesRead
 
                     ' Update status of uploading file'
                     If m_lblStatus IsNot Nothing Then
-                        m_lblStatus.Invoke(New UpdateTextCallback(AddressOf UpdateText), New Object() {tmp.ToString & " / " & fileLength.ToString})
+                        m_lblStatus.Invoke(New UpdateTextCallback(AddressOf UpdateText), New Object() {bytesSent.ToString & " / " & fileLength.ToString})
                     End If
 
                     If m_prgBar IsNot Nothing Then
-                        m_prgBar.Invoke(New UpdateProgressCallback(AddressOf UpdateProgress), New Object() {CLng(tmp), fileLength})
+                        m_prgBar.Invoke(New UpdateProgressCallback(AddressOf UpdateProgress), New Object() {CLng(bytesSent), fileLength})
                     End If
 
                 Loop While bytesRead <> 0

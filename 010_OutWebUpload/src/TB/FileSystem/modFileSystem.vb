@@ -47,7 +47,7 @@ Public Module modFileSystem
         Dim length As Integer
         Dim ptr As IntPtr
 
-        Dim dFunction As Boolean
+        Dim Saved As Boolean
 
         length = -1
 
@@ -107,12 +107,12 @@ Public Module modFileSystem
                 objWriter.Write(bArr)
                 objWriter.Close()
                 fs.Close()
-                dFunction = True
+                Saved = True
 
             End If
         End If
 
-        Return dFunction
+        Return Saved
 
     End Function
 
