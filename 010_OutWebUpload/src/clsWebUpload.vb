@@ -357,9 +357,9 @@ Public Class clsWebUpload
             System.IO.File.WriteAllBytes(ImageMani.FullName, My.Resources.ImageManipulation)
             ' regsvr32 is run silently, first to unregister and then to register. Process.Start
             ' does not wait for it, so each call is followed by a short pause.
-            Process.Start("regsvr32.exe", Chr(34) & ImageMani.FullName & Chr(34) & " /u /s")
+            Process.Start("regsvr32.exe", ControlChars.Quote & ImageMani.FullName & ControlChars.Quote & " /u /s")
             System.Threading.Thread.Sleep(100)
-            Process.Start("regsvr32.exe", Chr(34) & ImageMani.FullName & Chr(34) & " /s")
+            Process.Start("regsvr32.exe", ControlChars.Quote & ImageMani.FullName & ControlChars.Quote & " /s")
             System.Threading.Thread.Sleep(100)
         End If
     End Sub

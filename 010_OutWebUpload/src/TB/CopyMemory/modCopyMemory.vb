@@ -18,7 +18,7 @@ Public Module modCopyMemory
         Dim aEncoder As Encoding = New ASCIIEncoding
         Dim bString As String = aEncoder.GetString(aByteArr)
         ' Zero bytes from padding or empty fields come back as spaces.
-        Return bString.Replace(Chr(0), " "c)
+        Return bString.Replace(ControlChars.NullChar, " "c)
     End Function
 
     Private Function StructToByte(ByVal Struct As Object) As Byte()
