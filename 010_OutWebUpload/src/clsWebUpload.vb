@@ -222,8 +222,6 @@ Public Class clsWebUpload
             Dim NewSize As System.Drawing.Size = fImageSettings.ImageSize
             ' A zero width or height in the size setting means the source size is kept.
             If NewSize.Width = 0 Or NewSize.Height = 0 Then NewSize = DstBitmap.Size
-            ResizedBmp = New System.Drawing.Bitmap(NewSize.Width, NewSize.Height, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-            ResizedBmp.Dispose()
             ResizedBmp = TB.Imaging.modImaging.CreateReScaledImage(DstBitmap, NewSize)
             If ResizedBmp Is Nothing Then Exit Function
 
@@ -359,9 +357,9 @@ Public Class clsWebUpload
             System.IO.File.WriteAllBytes(ImageMani.FullName, My.Resources.ImageManipulation)
             ' regsvr32 is run silently, first to unregister and then to register. Process.Start
             ' does not wait for it, so each call is followed by a short pause.
-            Process.Start("regsvr32.exe", Chr(34) & ImageMani.FullName & Chr(34) & " /u /s")
+            Process.Start("regsvr32.exe", ControlChars.Quote & ImageMani.FullName & ControlChars.Quote & " /u /s")
             System.Threading.Thread.Sleep(100)
-            Process.Start("regsvr32.exe", Chr(34) & ImageMani.FullName & Chr(34) & " /s")
+            Process.Start("regsvr32.exe", ControlChars.Quote & ImageMani.FullName & ControlChars.Quote & " /s")
             System.Threading.Thread.Sleep(100)
         End If
     End Sub
