@@ -2034,9 +2034,9 @@ Partial Public Class clsBaumer
         If Me.Play = False Then Exit Sub
 
         Dim TheColor As RGB
-        Dim BMPdata() As Integer
-        Dim BMPdataR() As Integer
-        Dim BMPdataB() As Integer
+        Dim RedCount() As Integer
+        Dim GreenCount() As Integer
+        Dim BlueCount() As Integer
         Dim LightestRed As Byte
         Dim LightestGreen As Byte
         Dim LightestBlue As Byte
@@ -2054,9 +2054,9 @@ Partial Public Class clsBaumer
         Dim CurrentColor As Byte
 
         CurrentHeader = 0
-        ReDim BMPdata(255)
-        ReDim BMPdataR(255)
-        ReDim BMPdataB(255)
+        ReDim RedCount(255)
+        ReDim GreenCount(255)
+        ReDim BlueCount(255)
 
 
         LightestRed = 0
@@ -2071,9 +2071,9 @@ Partial Public Class clsBaumer
         For i = 0 To 255
             ' Bins start at -1 so CalculateFaktorForColor can tell unhit bins apart. Each hit adds
             ' n, so 3 hits at n = 10 leave 29.
-            BMPdata(i) = -1
-            BMPdataR(i) = -1
-            BMPdataB(i) = -1
+            RedCount(i) = -1
+            GreenCount(i) = -1
+            BlueCount(i) = -1
         Next
         '-------------------------------------------
         'Grössenunterschiede  kompensieren
@@ -2123,9 +2123,9 @@ Partial Public Class clsBaumer
             End If
 
             'Grösste und kleinste ermitteln
-            BMPdata(TheColor.R) += 1 * EveryNPixel
-            BMPdataR(TheColor.G) += 1 * EveryNPixel
-            BMPdataB(TheColor.B) += 1 * EveryNPixel
+            RedCount(TheColor.R) += 1 * EveryNPixel
+            GreenCount(TheColor.G) += 1 * EveryNPixel
+            BlueCount(TheColor.B) += 1 * EveryNPixel
 
             'Die Hellste Farbe suchen 
             If TheColor.R > LightestRed Then LightestRed = TheColor.R
@@ -2138,9 +2138,9 @@ Partial Public Class clsBaumer
 
         Next
 
-        Baumer.RgbLevels.Red = BMPdata
-        Baumer.RgbLevels.Green = BMPdataR
-        Baumer.RgbLevels.Blue = BMPdataB
+        Baumer.RgbLevels.Red = RedCount
+        Baumer.RgbLevels.Green = GreenCount
+        Baumer.RgbLevels.Blue = BlueCount
         Baumer.RgbLevels.LightestRed = LightestRed
         Baumer.RgbLevels.LightestGreen = LightestGreen
         Baumer.RgbLevels.LightestBlue = LightestBlue
