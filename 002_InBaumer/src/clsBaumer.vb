@@ -1970,24 +1970,24 @@ Partial Public Class clsBaumer
     ''' known. Otherwise the cached values stay.
     ''' </summary>
     Private Sub RefreshWhiteBalanceData()
-        Dim OldRedMax As Single
-        Dim OldGreenMax As Single
-        Dim OldblueMax As Single
+        Dim OldRedValue As Single
+        Dim OldGreenValue As Single
+        Dim OldBlueValue As Single
         Dim ErrorCode As Integer
         Dim OriginalFeatureState As BGAPI.BGAPI_FeatureState
 
         'Darum werden die Daten einmal abgerufen und dann gespeichert
-        OldRedMax = Baumer.WhiteBalance.Red.Value
-        OldGreenMax = Baumer.WhiteBalance.Green.Value
-        OldblueMax = Baumer.WhiteBalance.Blue.Value
+        OldRedValue = Baumer.WhiteBalance.Red.Value
+        OldGreenValue = Baumer.WhiteBalance.Green.Value
+        OldBlueValue = Baumer.WhiteBalance.Blue.Value
         ' Cleared so the frame callback can start a balance pass again.
         Me.SetWhiteBalanceAsyncFlag = False
 
-        If Me.Play = True AndAlso (Me.AutoWhiteBalance = False Or OldRedMax = -1 Or Baumer.WhiteBalance.Red.ValueMax < 0) Then
+        If Me.Play = True AndAlso (Me.AutoWhiteBalance = False Or OldRedValue = -1 Or Baumer.WhiteBalance.Red.ValueMax < 0) Then
             ' Reassigning re-trims the cached gains against the current range.
-            Baumer.WhiteBalance.Red.Value = OldRedMax
-            Baumer.WhiteBalance.Green.Value = OldGreenMax
-            Baumer.WhiteBalance.Blue.Value = OldblueMax
+            Baumer.WhiteBalance.Red.Value = OldRedValue
+            Baumer.WhiteBalance.Green.Value = OldGreenValue
+            Baumer.WhiteBalance.Blue.Value = OldBlueValue
 
             Dim FeatureWhiteBalance_Blue As New BGAPI.BGAPIX_TypeRangeFLOAT
             Dim FeatureWhiteBalance_Green As New BGAPI.BGAPIX_TypeRangeFLOAT
