@@ -960,11 +960,11 @@ Partial Public Class clsBaumer
 
         Dim ErrorCode As Integer
         Dim ValueList As New BGAPI.BGAPIX_TypeListINT
-        Dim iCurrFormat As BGAPI.BGAPI_FeatureState
+        Dim StartState As BGAPI.BGAPI_FeatureState
 
         If Me.IsConnected = False Then Return False
 
-        ErrorCode = Baumer.Camera.getStart(iCurrFormat)
+        ErrorCode = Baumer.Camera.getStart(StartState)
 
         ErrorCode = Baumer.Camera.getImageFormat(Nothing, ValueList)
 
@@ -983,7 +983,7 @@ Partial Public Class clsBaumer
             If G IsNot Nothing AndAlso G.Length > 0 Then
                 ValueList.current = CInt(Val(G))
                 ErrorCode = Baumer.Camera.setImageFormat(ValueList.array(ValueList.current))
-                Baumer.Camera.setStart(iCurrFormat.bIsEnabled)
+                Baumer.Camera.setStart(StartState.bIsEnabled)
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
