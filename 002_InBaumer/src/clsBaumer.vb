@@ -581,7 +581,7 @@ Partial Public Class clsBaumer
         Dim Ret As Integer = 1
         Dim SystemAllreadyCreated As Boolean = False
         Dim CameraAllreadyCreated As Boolean = False
-        Dim ErrorMessage As String = ""
+        Dim BgapiVersion As String = ""
 
         If L Is Nothing Then L = New List(Of String)
         If Baumer.System IsNot Nothing Then
@@ -591,9 +591,9 @@ Partial Public Class clsBaumer
             CameraAllreadyCreated = True
         End If
         Try
-            Ret = BGAPI.EntryPoint.getBGAPIVersion(ErrorMessage)
+            Ret = BGAPI.EntryPoint.getBGAPIVersion(BgapiVersion)
             If Ret = ERR Then
-                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & ErrorMessage, 30)
+                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & BgapiVersion, 30)
             End If
 
             Ret = BGAPI.EntryPoint.countSystems(i01)
@@ -740,7 +740,7 @@ Partial Public Class clsBaumer
     ''' the first match wins.
     ''' </summary>
     Private Function ConnectToCamera(ByVal CameraName As String, ByVal PinInputIndex As Integer, ByVal Opt As OptionEnum) As String
-        Dim G As String = ""
+        Dim BgapiVersion As String = ""
         Dim i01 As Integer
         Dim C As Integer
         Dim i As Integer
@@ -767,9 +767,9 @@ Partial Public Class clsBaumer
             ' Streaming stops before the camera objects are replaced.
             Me.Play = False
             '-------------------------------------
-            Ret = BGAPI.EntryPoint.getBGAPIVersion(G)
+            Ret = BGAPI.EntryPoint.getBGAPIVersion(BgapiVersion)
             If Ret = ERR Then
-                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & G, 30)
+                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & BgapiVersion, 30)
             End If
 
             Ret = BGAPI.EntryPoint.countSystems(i01)
