@@ -40,13 +40,13 @@ Public Class frmBaumerColors
     TimerMouse.Enabled = True
 
     'Generate background image
-    Dim bbb As New Bitmap(1, Me.Height)
-    Dim bbbBrush As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(bbb.Width, bbb.Height), Color.White, Color.LightGray)
-    Using g As Graphics = Graphics.FromImage(bbb)
-      g.FillRectangle(bbbBrush, New Rectangle(0, 0, bbb.Width, bbb.Height))
+    Dim BackgroundBitmap As New Bitmap(1, Me.Height)
+    Dim BackgroundBrush As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(BackgroundBitmap.Width, BackgroundBitmap.Height), Color.White, Color.LightGray)
+    Using g As Graphics = Graphics.FromImage(BackgroundBitmap)
+      g.FillRectangle(BackgroundBrush, New Rectangle(0, 0, BackgroundBitmap.Width, BackgroundBitmap.Height))
     End Using
-    bbbBrush.Dispose()
-    Me.BackgroundImage = bbb
+    BackgroundBrush.Dispose()
+    Me.BackgroundImage = BackgroundBitmap
 
   End Sub
 
