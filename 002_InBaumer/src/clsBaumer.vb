@@ -2014,7 +2014,7 @@ Partial Public Class clsBaumer
                     ' back.
                     Baumer.Camera.setWhiteBalance(True, 1, 1, 1)
                     ErrorCode = Baumer.Camera.getWhiteBalance(OriginalFeatureState, FeatureWhiteBalance_Red, FeatureWhiteBalance_Green, FeatureWhiteBalance_Blue, DefaultROI)
-                    If ErrorCode = 1 Then
+                    If ErrorCode = NOERR Then
                         Baumer.WhiteBalance.Red.Value = FeatureWhiteBalance_Red.current
                         Baumer.WhiteBalance.Green.Value = FeatureWhiteBalance_Green.current
                         Baumer.WhiteBalance.Blue.Value = FeatureWhiteBalance_Blue.current
@@ -2203,13 +2203,13 @@ Partial Public Class clsBaumer
 
         Dim ErrorCode As Integer
 
-        ErrorCode = 1
-        If ErrorCode = 1 Then ErrorCode = BImg.getPixelFormat(PixelFormat)
-        If ErrorCode = 1 Then ErrorCode = BImg.getSize(ImgSize.Width, ImgSize.Height)
+        ErrorCode = NOERR
+        If ErrorCode = NOERR Then ErrorCode = BImg.getPixelFormat(PixelFormat)
+        If ErrorCode = NOERR Then ErrorCode = BImg.getSize(ImgSize.Width, ImgSize.Height)
 
-        If ErrorCode = 1 And ImgSize.Width > 0 And ImgSize.Height > 0 Then ErrorCode = BImg.getBpp(Bpp)
-        If ErrorCode = 1 Then ErrorCode = BImg.getImageLength(Len)
-        If ErrorCode = 1 Then ErrorCode = BImg.[get](P)
+        If ErrorCode = NOERR And ImgSize.Width > 0 And ImgSize.Height > 0 Then ErrorCode = BImg.getBpp(Bpp)
+        If ErrorCode = NOERR Then ErrorCode = BImg.getImageLength(Len)
+        If ErrorCode = NOERR Then ErrorCode = BImg.[get](P)
 
         SyncLock ImageSyncLockCurrentImage
             ' The buffer is reallocated only when the frame length changes; otherwise the same
@@ -2223,7 +2223,7 @@ Partial Public Class clsBaumer
                     Stride = (ImgSize.Width + 3) And (Not 3)
                     Stride = Stride * 3
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
 
                 Case 17301505 'bgapix_imageformat_bw_y_8
                     Stride = (ImgSize.Width + 3) And (Not 3)
@@ -2231,7 +2231,7 @@ Partial Public Class clsBaumer
                     ' 644 and consumers treat the padding as image.
                     ImgSize.Width = (ImgSize.Width + 3) And (Not 3)
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
 
                 Case 36700186 'bgapix_imageformat_rgb_rgb_24
                     'Automatisch 4er Raster
@@ -2241,14 +2241,14 @@ Partial Public Class clsBaumer
                 Case 36700195 'bgapix_imageformat_rgb_bayer_8
                     Stride = ImgSize.Width * 3
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
             End Select
         End SyncLock
 
         Me.ImageIdentifier += 1
         If Me.ImageIdentifier >= 32767 Then Me.ImageIdentifier = 0
 
-        If ErrorCode = 1 Then
+        If ErrorCode = NOERR Then
             Return True
         Else
             Return False
