@@ -44,7 +44,7 @@ Public Class frmBaumerImageFormat
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        RaiseEvent ImageFormatHasChanged(CInt(lstFormat.SelectedIndex), CStr(lstFormat.SelectedItem))
+        RaiseEvent ImageFormatHasChanged(lstFormat.SelectedIndex, CStr(lstFormat.SelectedItem))
         Me.Visible = False
     End Sub
 
@@ -57,7 +57,7 @@ Public Class frmBaumerImageFormat
         btnApply.Enabled = False
         btnOk.Enabled = False
 
-        RaiseEvent ImageFormatHasChanged(CInt(lstFormat.SelectedIndex), CStr(lstFormat.SelectedItem))
+        RaiseEvent ImageFormatHasChanged(lstFormat.SelectedIndex, CStr(lstFormat.SelectedItem))
         ShowForm()
         btnApply.Enabled = True
         btnOk.Enabled = True
