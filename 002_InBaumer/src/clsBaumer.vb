@@ -516,7 +516,6 @@ Partial Public Class clsBaumer
     Public Function GetEmptyImage(ByVal ImageSize As System.Drawing.Size, ByVal Text As String) As System.Drawing.Bitmap
 
         GetEmptyImage = New Bitmap(ImageSize.Width, ImageSize.Height)
-        Dim MyText As String = Text
         Dim F As New System.Drawing.Font("Arial", 16, FontStyle.Regular, GraphicsUnit.Pixel)
         Dim X, Y As Integer
 
@@ -527,13 +526,13 @@ Partial Public Class clsBaumer
             MyGraph.Clear(Color.FromArgb(160, 15, 10))
 
             'Draw Text
-            X = CInt(MyGraph.MeasureString(MyText, F).Width)
-            Y = CInt(MyGraph.MeasureString(MyText, F).Height)
+            X = CInt(MyGraph.MeasureString(Text, F).Width)
+            Y = CInt(MyGraph.MeasureString(Text, F).Height)
 
             X = CInt((ImageSize.Width - X) / 2)
             Y = CInt((ImageSize.Height - Y) / 2)
 
-            MyGraph.DrawString(MyText, F, New SolidBrush(Color.White), X, Y)
+            MyGraph.DrawString(Text, F, New SolidBrush(Color.White), X, Y)
         End Using
 
     End Function
