@@ -516,7 +516,6 @@ Partial Public Class clsBaumer
     Public Function GetEmptyImage(ByVal ImageSize As System.Drawing.Size, ByVal Text As String) As System.Drawing.Bitmap
 
         GetEmptyImage = New Bitmap(ImageSize.Width, ImageSize.Height)
-        Dim MyText As String = Text
         Dim F As New System.Drawing.Font("Arial", 16, FontStyle.Regular, GraphicsUnit.Pixel)
         Dim X, Y As Integer
 
@@ -527,13 +526,13 @@ Partial Public Class clsBaumer
             MyGraph.Clear(Color.FromArgb(160, 15, 10))
 
             'Draw Text
-            X = CInt(MyGraph.MeasureString(MyText, F).Width)
-            Y = CInt(MyGraph.MeasureString(MyText, F).Height)
+            X = CInt(MyGraph.MeasureString(Text, F).Width)
+            Y = CInt(MyGraph.MeasureString(Text, F).Height)
 
             X = CInt((ImageSize.Width - X) / 2)
             Y = CInt((ImageSize.Height - Y) / 2)
 
-            MyGraph.DrawString(MyText, F, New SolidBrush(Color.White), X, Y)
+            MyGraph.DrawString(Text, F, New SolidBrush(Color.White), X, Y)
         End Using
 
     End Function
@@ -581,7 +580,7 @@ Partial Public Class clsBaumer
         Dim Ret As Integer = 1
         Dim SystemAllreadyCreated As Boolean = False
         Dim CameraAllreadyCreated As Boolean = False
-        Dim ErrorMessage As String = ""
+        Dim BgapiVersion As String = ""
 
         If L Is Nothing Then L = New List(Of String)
         If Baumer.System IsNot Nothing Then
@@ -591,9 +590,9 @@ Partial Public Class clsBaumer
             CameraAllreadyCreated = True
         End If
         Try
-            Ret = BGAPI.EntryPoint.getBGAPIVersion(ErrorMessage)
+            Ret = BGAPI.EntryPoint.getBGAPIVersion(BgapiVersion)
             If Ret = ERR Then
-                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & ErrorMessage, 30)
+                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & BgapiVersion, 30)
             End If
 
             Ret = BGAPI.EntryPoint.countSystems(i01)
@@ -740,7 +739,7 @@ Partial Public Class clsBaumer
     ''' the first match wins.
     ''' </summary>
     Private Function ConnectToCamera(ByVal CameraName As String, ByVal PinInputIndex As Integer, ByVal Opt As OptionEnum) As String
-        Dim G As String = ""
+        Dim BgapiVersion As String = ""
         Dim i01 As Integer
         Dim C As Integer
         Dim i As Integer
@@ -767,9 +766,9 @@ Partial Public Class clsBaumer
             ' Streaming stops before the camera objects are replaced.
             Me.Play = False
             '-------------------------------------
-            Ret = BGAPI.EntryPoint.getBGAPIVersion(G)
+            Ret = BGAPI.EntryPoint.getBGAPIVersion(BgapiVersion)
             If Ret = ERR Then
-                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & G, 30)
+                Me.fMessageBox.ShowMessage("Baumer driver no installed or bad version" & vbCrLf & BgapiVersion, 30)
             End If
 
             Ret = BGAPI.EntryPoint.countSystems(i01)
@@ -960,11 +959,11 @@ Partial Public Class clsBaumer
 
         Dim ErrorCode As Integer
         Dim ValueList As New BGAPI.BGAPIX_TypeListINT
-        Dim iCurrFormat As BGAPI.BGAPI_FeatureState
+        Dim StartState As BGAPI.BGAPI_FeatureState
 
         If Me.IsConnected = False Then Return False
 
-        ErrorCode = Baumer.Camera.getStart(iCurrFormat)
+        ErrorCode = Baumer.Camera.getStart(StartState)
 
         ErrorCode = Baumer.Camera.getImageFormat(Nothing, ValueList)
 
@@ -983,7 +982,7 @@ Partial Public Class clsBaumer
             If G IsNot Nothing AndAlso G.Length > 0 Then
                 ValueList.current = CInt(Val(G))
                 ErrorCode = Baumer.Camera.setImageFormat(ValueList.array(ValueList.current))
-                Baumer.Camera.setStart(iCurrFormat.bIsEnabled)
+                Baumer.Camera.setStart(StartState.bIsEnabled)
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1970,24 +1969,24 @@ Partial Public Class clsBaumer
     ''' known. Otherwise the cached values stay.
     ''' </summary>
     Private Sub RefreshWhiteBalanceData()
-        Dim OldRedMax As Single
-        Dim OldGreenMax As Single
-        Dim OldblueMax As Single
+        Dim OldRedValue As Single
+        Dim OldGreenValue As Single
+        Dim OldBlueValue As Single
         Dim ErrorCode As Integer
         Dim OriginalFeatureState As BGAPI.BGAPI_FeatureState
 
         'Darum werden die Daten einmal abgerufen und dann gespeichert
-        OldRedMax = Baumer.WhiteBalance.Red.Value
-        OldGreenMax = Baumer.WhiteBalance.Green.Value
-        OldblueMax = Baumer.WhiteBalance.Blue.Value
+        OldRedValue = Baumer.WhiteBalance.Red.Value
+        OldGreenValue = Baumer.WhiteBalance.Green.Value
+        OldBlueValue = Baumer.WhiteBalance.Blue.Value
         ' Cleared so the frame callback can start a balance pass again.
         Me.SetWhiteBalanceAsyncFlag = False
 
-        If Me.Play = True AndAlso (Me.AutoWhiteBalance = False Or OldRedMax = -1 Or Baumer.WhiteBalance.Red.ValueMax < 0) Then
+        If Me.Play = True AndAlso (Me.AutoWhiteBalance = False Or OldRedValue = -1 Or Baumer.WhiteBalance.Red.ValueMax < 0) Then
             ' Reassigning re-trims the cached gains against the current range.
-            Baumer.WhiteBalance.Red.Value = OldRedMax
-            Baumer.WhiteBalance.Green.Value = OldGreenMax
-            Baumer.WhiteBalance.Blue.Value = OldblueMax
+            Baumer.WhiteBalance.Red.Value = OldRedValue
+            Baumer.WhiteBalance.Green.Value = OldGreenValue
+            Baumer.WhiteBalance.Blue.Value = OldBlueValue
 
             Dim FeatureWhiteBalance_Blue As New BGAPI.BGAPIX_TypeRangeFLOAT
             Dim FeatureWhiteBalance_Green As New BGAPI.BGAPIX_TypeRangeFLOAT
@@ -2014,7 +2013,7 @@ Partial Public Class clsBaumer
                     ' back.
                     Baumer.Camera.setWhiteBalance(True, 1, 1, 1)
                     ErrorCode = Baumer.Camera.getWhiteBalance(OriginalFeatureState, FeatureWhiteBalance_Red, FeatureWhiteBalance_Green, FeatureWhiteBalance_Blue, DefaultROI)
-                    If ErrorCode = 1 Then
+                    If ErrorCode = NOERR Then
                         Baumer.WhiteBalance.Red.Value = FeatureWhiteBalance_Red.current
                         Baumer.WhiteBalance.Green.Value = FeatureWhiteBalance_Green.current
                         Baumer.WhiteBalance.Blue.Value = FeatureWhiteBalance_Blue.current
@@ -2034,9 +2033,9 @@ Partial Public Class clsBaumer
         If Me.Play = False Then Exit Sub
 
         Dim TheColor As RGB
-        Dim BMPdata() As Integer
-        Dim BMPdataR() As Integer
-        Dim BMPdataB() As Integer
+        Dim RedCount() As Integer
+        Dim GreenCount() As Integer
+        Dim BlueCount() As Integer
         Dim LightestRed As Byte
         Dim LightestGreen As Byte
         Dim LightestBlue As Byte
@@ -2054,9 +2053,9 @@ Partial Public Class clsBaumer
         Dim CurrentColor As Byte
 
         CurrentHeader = 0
-        ReDim BMPdata(255)
-        ReDim BMPdataR(255)
-        ReDim BMPdataB(255)
+        ReDim RedCount(255)
+        ReDim GreenCount(255)
+        ReDim BlueCount(255)
 
 
         LightestRed = 0
@@ -2071,9 +2070,9 @@ Partial Public Class clsBaumer
         For i = 0 To 255
             ' Bins start at -1 so CalculateFaktorForColor can tell unhit bins apart. Each hit adds
             ' n, so 3 hits at n = 10 leave 29.
-            BMPdata(i) = -1
-            BMPdataR(i) = -1
-            BMPdataB(i) = -1
+            RedCount(i) = -1
+            GreenCount(i) = -1
+            BlueCount(i) = -1
         Next
         '-------------------------------------------
         'Grössenunterschiede  kompensieren
@@ -2123,9 +2122,9 @@ Partial Public Class clsBaumer
             End If
 
             'Grösste und kleinste ermitteln
-            BMPdata(TheColor.R) += 1 * EveryNPixel
-            BMPdataR(TheColor.G) += 1 * EveryNPixel
-            BMPdataB(TheColor.B) += 1 * EveryNPixel
+            RedCount(TheColor.R) += 1 * EveryNPixel
+            GreenCount(TheColor.G) += 1 * EveryNPixel
+            BlueCount(TheColor.B) += 1 * EveryNPixel
 
             'Die Hellste Farbe suchen 
             If TheColor.R > LightestRed Then LightestRed = TheColor.R
@@ -2138,9 +2137,9 @@ Partial Public Class clsBaumer
 
         Next
 
-        Baumer.RgbLevels.Red = BMPdata
-        Baumer.RgbLevels.Green = BMPdataR
-        Baumer.RgbLevels.Blue = BMPdataB
+        Baumer.RgbLevels.Red = RedCount
+        Baumer.RgbLevels.Green = GreenCount
+        Baumer.RgbLevels.Blue = BlueCount
         Baumer.RgbLevels.LightestRed = LightestRed
         Baumer.RgbLevels.LightestGreen = LightestGreen
         Baumer.RgbLevels.LightestBlue = LightestBlue
@@ -2203,13 +2202,13 @@ Partial Public Class clsBaumer
 
         Dim ErrorCode As Integer
 
-        ErrorCode = 1
-        If ErrorCode = 1 Then ErrorCode = BImg.getPixelFormat(PixelFormat)
-        If ErrorCode = 1 Then ErrorCode = BImg.getSize(ImgSize.Width, ImgSize.Height)
+        ErrorCode = NOERR
+        If ErrorCode = NOERR Then ErrorCode = BImg.getPixelFormat(PixelFormat)
+        If ErrorCode = NOERR Then ErrorCode = BImg.getSize(ImgSize.Width, ImgSize.Height)
 
-        If ErrorCode = 1 And ImgSize.Width > 0 And ImgSize.Height > 0 Then ErrorCode = BImg.getBpp(Bpp)
-        If ErrorCode = 1 Then ErrorCode = BImg.getImageLength(Len)
-        If ErrorCode = 1 Then ErrorCode = BImg.[get](P)
+        If ErrorCode = NOERR And ImgSize.Width > 0 And ImgSize.Height > 0 Then ErrorCode = BImg.getBpp(Bpp)
+        If ErrorCode = NOERR Then ErrorCode = BImg.getImageLength(Len)
+        If ErrorCode = NOERR Then ErrorCode = BImg.[get](P)
 
         SyncLock ImageSyncLockCurrentImage
             ' The buffer is reallocated only when the frame length changes; otherwise the same
@@ -2223,7 +2222,7 @@ Partial Public Class clsBaumer
                     Stride = (ImgSize.Width + 3) And (Not 3)
                     Stride = Stride * 3
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
 
                 Case 17301505 'bgapix_imageformat_bw_y_8
                     Stride = (ImgSize.Width + 3) And (Not 3)
@@ -2231,7 +2230,7 @@ Partial Public Class clsBaumer
                     ' 644 and consumers treat the padding as image.
                     ImgSize.Width = (ImgSize.Width + 3) And (Not 3)
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
 
                 Case 36700186 'bgapix_imageformat_rgb_rgb_24
                     'Automatisch 4er Raster
@@ -2241,14 +2240,14 @@ Partial Public Class clsBaumer
                 Case 36700195 'bgapix_imageformat_rgb_bayer_8
                     Stride = ImgSize.Width * 3
                     Marshal.Copy(P, Me.m_ImageBufferArray, 0, Len)
-                    ErrorCode = 1
+                    ErrorCode = NOERR
             End Select
         End SyncLock
 
         Me.ImageIdentifier += 1
         If Me.ImageIdentifier >= 32767 Then Me.ImageIdentifier = 0
 
-        If ErrorCode = 1 Then
+        If ErrorCode = NOERR Then
             Return True
         Else
             Return False
