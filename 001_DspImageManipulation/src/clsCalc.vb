@@ -283,9 +283,9 @@ Class clsCalc
         actionIndex += 1
         MainIndex = (actionIndex / totalActions) * 100
 
-        ' 5 is IpiRows. PixelValue is scaled by 1000 because Value holds integers, and IpiZeilen
+        ' PixelValue is scaled by 1000 because Value holds integers, and IpiZeilen
         ' divides it back, so 2.5 becomes 2500 and then 2.5 rows.
-        PixelCalcValue = New Integer() {5, PixelValue * 1000}
+        PixelCalcValue = New Integer() {CalcIndexEnum.IpiRows, PixelValue * 1000}
         PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue)
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
@@ -1154,7 +1154,7 @@ Class clsCalc
         Dim i88(2) As Integer
         Dim r88() As Byte = ImgArray.Clone
 
-        i88(0) = 3
+        i88(0) = CalcIndexEnum.BlurInternal
         i88(1) = 2
         i88(2) = BlurSize
         ' i88 holds BlurInternal, soft mode and the strength, the same layout Blur expects.
