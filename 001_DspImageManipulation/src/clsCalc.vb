@@ -1148,39 +1148,39 @@ Class clsCalc
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function BackGroundBlur(ByRef ImgArray() As Byte, ByVal ImgSize As Size, ByVal PixFormat As PixelFormat, ByVal BlurSize As Integer) As Integer
-        Dim Rc, mBend As Integer
-        Dim iA As Integer
-        Dim iB As Integer
-        Dim i88(2) As Integer
-        Dim r88() As Byte = ImgArray.Clone
+        Dim GrayValue, Index As Integer
+        Dim bpp As Integer
+        Dim BlurResult As Integer
+        Dim BlurOptions(2) As Integer
+        Dim BlurredArray() As Byte = ImgArray.Clone
 
-        i88(0) = CalcIndexEnum.BlurInternal
-        i88(1) = 2
-        i88(2) = BlurSize
-        ' i88 holds BlurInternal, soft mode and the strength, the same layout Blur expects.
-        iB = Blur(r88, Nothing, ImgSize, PixFormat, i88)
+        BlurOptions(0) = CalcIndexEnum.BlurInternal
+        BlurOptions(1) = 2
+        BlurOptions(2) = BlurSize
+        ' BlurOptions holds BlurInternal, soft mode and the strength, the same layout Blur expects.
+        BlurResult = Blur(BlurredArray, Nothing, ImgSize, PixFormat, BlurOptions)
         If My.Computer.Name = "DEVLAPTOP.example" Then
-            Dim bmDBGSrc As Bitmap = ArrayToBitmapData(r88, ImgSize, PixFormat)
+            Dim bmDBGSrc As Bitmap = ArrayToBitmapData(BlurredArray, ImgSize, PixFormat)
             bmDBGSrc.Save("C:\blurtest.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
         End If
         Select Case PixFormat
             Case PixelFormat.Format24bppRgb
-                iA = 3
+                bpp = 3
             Case PixelFormat.Format32bppRgb
-                iA = 4
+                bpp = 4
             Case Else
-                iA = 3
+                bpp = 3
         End Select
-        For mBend = 0 To ImgArray.Length - 1 - iA Step iA
-            Rc = (CInt(r88(mBend + 0)) + r88(mBend + 1) + r88(mBend + 2)) / 3
-            If Rc < 128 Then
-                ImgArray(mBend + 0) = 255 - ImgArray(mBend + 0)
-                ImgArray(mBend + 1) = 255 - ImgArray(mBend + 1)
-                ImgArray(mBend + 2) = 255 - ImgArray(mBend + 2)
+        For Index = 0 To ImgArray.Length - 1 - bpp Step bpp
+            GrayValue = (CInt(BlurredArray(Index + 0)) + BlurredArray(Index + 1) + BlurredArray(Index + 2)) / 3
+            If GrayValue < 128 Then
+                ImgArray(Index + 0) = 255 - ImgArray(Index + 0)
+                ImgArray(Index + 1) = 255 - ImgArray(Index + 1)
+                ImgArray(Index + 2) = 255 - ImgArray(Index + 2)
             End If
             If CancelOperation Then Exit For
         Next
-        Return iB
+        Return BlurResult
     End Function
 
     ''' <summary>
