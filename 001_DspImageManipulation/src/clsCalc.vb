@@ -1363,18 +1363,18 @@ Class clsCalc
                                      ByVal ColToChange_Blue As Byte, _
                                  ByVal Tollerance As Integer, ByVal ExpandSize As Single, _
                                  ByVal bpp As Integer, ByVal Stride As Integer, ByVal InvertColorSelection As Boolean, ByVal InvertFunction As Boolean) As Boolean
-        Dim SelectCorrectColor, GelbBeSsr, gelbGruenSr, gelbBlausSr As Boolean
+        Dim SelectCorrectColor, RedInRange, GreenInRange, BlueInRange As Boolean
         Dim Mred As Byte = Arr(Index + 0)
         Dim MGreen As Byte = Arr(Index + 1)
         Dim Mblue As Byte = Arr(Index + 2)
 
         'kontrolle, ob  und wenn ja, welcher Farbton getroffen wird
-        If Mred >= ColToChange_Red - Tollerance And Mred <= ColToChange_Red + Tollerance Then GelbBeSsr = True
-        If MGreen >= ColToChange_Green - Tollerance And MGreen <= ColToChange_Green + Tollerance Then gelbGruenSr = True
-        If Mblue >= ColToChange_Blue - Tollerance And Mblue <= ColToChange_Blue + Tollerance Then gelbBlausSr = True
+        If Mred >= ColToChange_Red - Tollerance And Mred <= ColToChange_Red + Tollerance Then RedInRange = True
+        If MGreen >= ColToChange_Green - Tollerance And MGreen <= ColToChange_Green + Tollerance Then GreenInRange = True
+        If Mblue >= ColToChange_Blue - Tollerance And Mblue <= ColToChange_Blue + Tollerance Then BlueInRange = True
 
         'Wenn alle erfüllt sind, dann Pixel kopieren und isolieren
-        If GelbBeSsr And gelbGruenSr And gelbBlausSr Then SelectCorrectColor = True
+        If RedInRange And GreenInRange And BlueInRange Then SelectCorrectColor = True
 
         'gilt für alle
         If InvertColorSelection Then SelectCorrectColor = Not SelectCorrectColor
@@ -1437,12 +1437,12 @@ Class clsCalc
     End Function
 
     ''' <summary>
-    ''' Factor is the weight of Red1: 0.25 with 200 and 100 gives 125.
+    ''' Factor is the weight of Byte1: 0.25 with 200 and 100 gives 125.
     ''' </summary>
-    Private Function GetFactorByte(ByVal Red1 As Byte, ByVal Red2 As Byte, ByVal Factor As Single) As Byte
+    Private Function GetFactorByte(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Factor As Single) As Byte
         Dim rnd1, rnd2 As Integer
-        rnd1 = Red1
-        rnd2 = Red2
+        rnd1 = Byte1
+        rnd2 = Byte2
         Dim mReturn As Integer = rnd1 * Factor + rnd2 * (1 - Factor)
         Return ByteTrim(mReturn)
     End Function
