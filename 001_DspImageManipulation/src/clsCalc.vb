@@ -174,8 +174,8 @@ Class clsCalc
         Dim newStartTime As Date = Now
 
         Dim DebugInfo As Boolean = True
-        Dim MyPixelValue As Integer = -1
-        Dim mConBx As Bitmap = Nothing
+        Dim RadiusToCalc As Integer = -1
+        Dim bmResult As Bitmap = Nothing
 
         ' Adjust entries 6, 9 and 11 override the blur strength, the background blur size and the
         ' contrast when above zero. A caller-supplied array therefore needs at least 12 entries.
@@ -207,7 +207,7 @@ Class clsCalc
             ' Quickest limits sharpening and differencing to a circle around the centre of the
             ' rotated canvas. For a 400 x 300 source the radius is 150 px; -1 in the other modes
             ' means the whole image.
-            MyPixelValue = System.Math.Min(bmSrc.Height, bmSrc.Width) * 0.5
+            RadiusToCalc = System.Math.Min(bmSrc.Height, bmSrc.Width) * 0.5
         End If
 
         '****************************************************
@@ -258,7 +258,7 @@ Class clsCalc
         PixelCalcValue(1) = 1
         PixelCalcValue(2) = 10000
         If SpeedMode = SpeedModeEnum.Quickest Then PixelCalcValue(2) = 5500
-        PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, MyPixelValue)
+        PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, RadiusToCalc)
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
         If mImgTime < sw.ElapsedMilliseconds Then mImgTime = sw.ElapsedMilliseconds : mImgInfo = ProgressWort
@@ -337,7 +337,7 @@ Class clsCalc
         ' Value(1) = 0 averages no channel, and Value(2) = 100 keeps the saturation. Equal pixels
         ' map to 128; for example 200 against 100 gives 128 - 100 + 50 = 78.
         PixelCalcValue = New Integer() {CalcIndexEnum.DifferenceGray, 0, 100}
-        PixelManipulationCalc(ImgArray, ImgArray2, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, MyPixelValue)
+        PixelManipulationCalc(ImgArray, ImgArray2, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, RadiusToCalc)
         Dim mVerteilungsFaktor As Integer = PixelCalcValue(0)
         m_IpiAnalyseArray = ImgArray.Clone
         sw.Stop()
@@ -459,8 +459,8 @@ Class clsCalc
                                          .Y = ((bmSrc.Height - OriginalBitmapSize.Height) / 2), _
                                          .Width = OriginalBitmapSize.Width, .Height = OriginalBitmapSize.Height}
         'Hier könnte man ruhig ein bmTrg nehmen, das Ergebnis reicht, das Bild dann nur in einem Picbox anzeigen
-        mConBx = New Bitmap(rec.Width, rec.Height, bmSrc.PixelFormat)
-        Using g As Graphics = Graphics.FromImage(mConBx)
+        bmResult = New Bitmap(rec.Width, rec.Height, bmSrc.PixelFormat)
+        Using g As Graphics = Graphics.FromImage(bmResult)
             'Speedmodus
             g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
             g.SmoothingMode = SmoothingMode.None
@@ -484,7 +484,7 @@ Class clsCalc
         ProgressWort = "DONE in " & _
             Math.Round(Now.Subtract(newStartTime).TotalSeconds, 1) _
             & "s" & vbCrLf & "Max: " & mImgInfo & " " & mImgTime & "ms"
-        Return mConBx
+        Return bmResult
         Finally
             ' Cleared at the end of every run, also when a step throws; IsBusy reports this flag.
             DoCopyIsActive = False
@@ -498,32 +498,32 @@ Class clsCalc
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CalcIpiAnalyseValue(ByVal Arr() As Byte, ByVal ImgSize As Size) As Integer
-        Dim Cp1 As Bitmap = ArrayToBitmapData(Arr, ImgSize, PixelFormat.Format24bppRgb)
+        Dim FullBitmap As Bitmap = ArrayToBitmapData(Arr, ImgSize, PixelFormat.Format24bppRgb)
 
-        Dim cp2 As New Bitmap(32, 32, PixelFormat.Format24bppRgb)
-        Using n As Graphics = Graphics.FromImage(cp2)
-            n.InterpolationMode = InterpolationMode.HighQualityBilinear
-            n.DrawImage(Cp1, New Rectangle(0, 0, cp2.Width, cp2.Height), New Rectangle(0, 0, Cp1.Width, Cp1.Height), GraphicsUnit.Pixel)
+        Dim SmallBitmap As New Bitmap(32, 32, PixelFormat.Format24bppRgb)
+        Using g As Graphics = Graphics.FromImage(SmallBitmap)
+            g.InterpolationMode = InterpolationMode.HighQualityBilinear
+            g.DrawImage(FullBitmap, New Rectangle(0, 0, SmallBitmap.Width, SmallBitmap.Height), New Rectangle(0, 0, FullBitmap.Width, FullBitmap.Height), GraphicsUnit.Pixel)
         End Using
-        Cp1.Dispose()
+        FullBitmap.Dispose()
 
-        Arr = BitmapDataToArray(cp2, PixelFormat.Format24bppRgb)
+        Arr = BitmapDataToArray(SmallBitmap, PixelFormat.Format24bppRgb)
 
-        Dim bm(2) As Integer
-        bm(0) = CalcIndexEnum.BlurInternal
-        bm(1) = 2
-        bm(2) = 1000
-        Blur(Arr, Nothing, cp2.Size, cp2.PixelFormat, bm)
+        Dim BlurOptions(2) As Integer
+        BlurOptions(0) = CalcIndexEnum.BlurInternal
+        BlurOptions(1) = 2
+        BlurOptions(2) = 1000
+        Blur(Arr, Nothing, SmallBitmap.Size, SmallBitmap.PixelFormat, BlurOptions)
         Dim NewLineIndex As Integer = Arr.Length / 2
-        Dim b3 As Integer = 0.5 * Arr(NewLineIndex + 0) + 0.5 * Arr(NewLineIndex + 0 + 3)
-        Dim b1 As Integer = 0.5 * Arr(NewLineIndex + 1) + 0.5 * Arr(NewLineIndex + 1 + 3)
-        Dim b2 As Integer = 0.5 * Arr(NewLineIndex + 2) + 0.5 * Arr(NewLineIndex + 2 + 3)
-        Dim mLow As Integer = Math.Min(b3, b1)
-        mLow = Math.Min(b3, b2)
-        mLow = Math.Min(mLow, b1)
-        Dim mHigh As Integer = Math.Max(b3, b1)
-        mHigh = Math.Max(b3, b2)
-        mHigh = Math.Max(mHigh, b1)
+        Dim Channel0 As Integer = 0.5 * Arr(NewLineIndex + 0) + 0.5 * Arr(NewLineIndex + 0 + 3)
+        Dim Channel1 As Integer = 0.5 * Arr(NewLineIndex + 1) + 0.5 * Arr(NewLineIndex + 1 + 3)
+        Dim Channel2 As Integer = 0.5 * Arr(NewLineIndex + 2) + 0.5 * Arr(NewLineIndex + 2 + 3)
+        Dim mLow As Integer = Math.Min(Channel0, Channel1)
+        mLow = Math.Min(Channel0, Channel2)
+        mLow = Math.Min(mLow, Channel1)
+        Dim mHigh As Integer = Math.Max(Channel0, Channel1)
+        mHigh = Math.Max(Channel0, Channel2)
+        mHigh = Math.Max(mHigh, Channel1)
         Dim IpiAnalyseValue As Integer = mHigh - mLow
         IpiAnalyseValue *= 10
         If IpiAnalyseValue > 255 Then IpiAnalyseValue = 255
