@@ -568,19 +568,19 @@ Class clsCalc
         ' Row 0 of NewArray is never written, since a copy needs FaktorRowIndex < Index. This
         ' therefore compares the first Stride + 1 bytes against zero: ChangeArt is set when all of
         ' them are below 128.
-        For sind As Integer = 0 To Stride
-            Dim mValue As Integer = Math.Abs(CInt(ImgArray(sind)) - NewArray(sind))
+        For ByteIndex As Integer = 0 To Stride
+            Dim mValue As Integer = Math.Abs(CInt(ImgArray(ByteIndex)) - NewArray(ByteIndex))
             If MaxChangeValue < mValue Then MaxChangeValue = mValue
         Next
         If MaxChangeValue < 128 Then ChangeArt = True
 
         ' The final BitsPerPixel bytes stay unchanged. With ChangeArt, 100 against 60 gives (100 +
         ' 195) / 2 = 148; without it, the plain average 80.
-        For sind As Integer = 0 To ImgArray.Length - BitsPerPixel - 1
+        For ByteIndex As Integer = 0 To ImgArray.Length - BitsPerPixel - 1
             If ChangeArt Then
-                ImgArray(sind) = (ImgArray(sind + 0) * 0.5 + (255 - NewArray(sind)) * 0.5)
+                ImgArray(ByteIndex) = (ImgArray(ByteIndex + 0) * 0.5 + (255 - NewArray(ByteIndex)) * 0.5)
             Else
-                ImgArray(sind + 0) = (ImgArray(sind + 0) * 0.5 + NewArray(sind + 0) * 0.5)
+                ImgArray(ByteIndex + 0) = (ImgArray(ByteIndex + 0) * 0.5 + NewArray(ByteIndex + 0) * 0.5)
             End If
         Next
         ' Nothing converts to 0 for an Integer, the success code of PixelManipulationCalc.
@@ -693,10 +693,9 @@ Class clsCalc
         With ImageSize
             PicCenter = New Point(.Width / 2, .Height / 2)
         End With
-        ' This is the last index, not the length.
-        Dim arraylength As Integer = UBound(ImgArray)
+        Dim lastArrayIndex As Integer = UBound(ImgArray)
         'Arraysize anpassen
-        ReDim ImgArrayCopy(arraylength)
+        ReDim ImgArrayCopy(lastArrayIndex)
         Dim bpp As Integer = BytesInPixelFormat(PixelFormat)
         Stride = GetScanline(ImageSize, PixelFormat)
         'zugehörige Werte festlegen
@@ -750,7 +749,7 @@ Class clsCalc
                 For x2 As Integer = 0 To ImageSize.Width
                     newIndex = (y * Stride + x2 * bpp)
 
-                    If newIndex + bpp > arraylength Then
+                    If newIndex + bpp > lastArrayIndex Then
                         Exit For
                     End If
                     'Werte eines Pixel ermitteln
@@ -1102,7 +1101,7 @@ Class clsCalc
                     End If
                 Next
 
-                If (newIndex > arraylength) Then
+                If (newIndex > lastArrayIndex) Then
 
                     Exit For
                 End If
@@ -1211,13 +1210,13 @@ Class clsCalc
     Private Function NoiseReduction(ByVal Arr() As Byte, ByVal Index As Integer, ByVal StepSize As Byte, ByVal ColorTollerance As Byte, ByVal bpp As Integer, ByVal Stride As Integer) As Byte
         Dim returnValue As Byte
         Dim newColorValue As Byte
-        Dim varx As Single
+        Dim StepsLeft As Single
         If ColorTollerance <= 0 Then ColorTollerance = 1
         Dim indexleft As Integer = Index
         Dim indexright As Integer = Index
         Dim indextop As Integer = Index
         Dim indexbottom As Integer = Index
-        varx = StepSize
+        StepsLeft = StepSize
         ' The dictionary is a class field cleared on every call, so calls must not overlap.
         NoiseReductionDictionary.Clear()
         ' Returned only when no neighbour lies inside the array; otherwise the first key met with
@@ -1274,8 +1273,8 @@ Class clsCalc
             End If
 
 
-            varx -= 1
-            If varx < 0 Then Exit Do
+            StepsLeft -= 1
+            If StepsLeft < 0 Then Exit Do
         Loop
         Dim mCount As Integer = -1
         For Each colorKey As Byte In NoiseReductionDictionary.Keys
@@ -1283,7 +1282,7 @@ Class clsCalc
             If mCount = -1 OrElse CInt(NoiseReductionDictionary(colorKey)) > mCount Then
                 returnValue = colorKey : mCount = NoiseReductionDictionary(colorKey)
             End If
-            varx -= 1
+            StepsLeft -= 1
         Next
         Return returnValue
     End Function
