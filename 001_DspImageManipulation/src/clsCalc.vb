@@ -1188,11 +1188,10 @@ Class clsCalc
     ''' </summary>
     Private Sub FarbSaettigung(ByVal Factor As Single, ByRef Red As Integer, ByRef Green As Integer, ByRef Blue As Integer)
         If Factor = 1 Then Exit Sub
-        Dim Saettiungsfaktor As Single = Factor
         Dim GrayValue As Integer = (Red + Green + Blue) / 3
-        Red = Saettiungsfaktor * Red + (1 - Saettiungsfaktor) * GrayValue
-        Green = Saettiungsfaktor * Green + (1 - Saettiungsfaktor) * GrayValue
-        Blue = Saettiungsfaktor * Blue + (1 - Saettiungsfaktor) * GrayValue
+        Red = Factor * Red + (1 - Factor) * GrayValue
+        Green = Factor * Green + (1 - Factor) * GrayValue
+        Blue = Factor * Blue + (1 - Factor) * GrayValue
     End Sub
 
 
@@ -1439,10 +1438,7 @@ Class clsCalc
     ''' Factor is the weight of Byte1: 0.25 with 200 and 100 gives 125.
     ''' </summary>
     Private Function GetFactorByte(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Factor As Single) As Byte
-        Dim rnd1, rnd2 As Integer
-        rnd1 = Byte1
-        rnd2 = Byte2
-        Dim mReturn As Integer = rnd1 * Factor + rnd2 * (1 - Factor)
+        Dim mReturn As Integer = Byte1 * Factor + Byte2 * (1 - Factor)
         Return ByteTrim(mReturn)
     End Function
     Private Function SharpThisColor(ByRef Arr() As Byte, ByVal Index As Integer, ByVal BlurValue As Single, ByVal bpp As Integer, ByVal Stride As Integer, ByVal InvertFunction As Boolean, ByVal StepSize As Integer) As Byte
