@@ -1278,7 +1278,7 @@ Class clsCalc
         Dim mCount As Integer = -1
         For Each colorKey As Byte In NoiseReductionDictionary.Keys
             If CancelOperation Then Exit For
-            If mCount = -1 OrElse CInt(NoiseReductionDictionary(colorKey)) > mCount Then
+            If mCount = -1 OrElse NoiseReductionDictionary(colorKey) > mCount Then
                 returnValue = colorKey : mCount = NoiseReductionDictionary(colorKey)
             End If
             StepsLeft -= 1
