@@ -1298,7 +1298,7 @@ Class clsCalc
         ' This returns the same object, not a copy; the caller must not dispose it twice.
         If m_CancelOperation Then Return bmSrc
         Angle = MyTrimAngle(Angle)
-        Dim ClonedBitmap As Bitmap
+        Dim bmTrg As Bitmap
         Dim rec1, rec2 As Rectangle
         Dim m As New Drawing2D.Matrix()
 
@@ -1313,20 +1313,20 @@ Class clsCalc
         'Die Zielgröße
         newWidth = Math.Abs((rec1.Height * Math.Sin(Angle * degreesToRadians))) + Math.Abs((rec1.Width * Math.Cos(Angle * degreesToRadians)))
         newHeight = Math.Abs((rec1.Height * Math.Cos(Angle * degreesToRadians))) + Math.Abs((rec1.Width * Math.Sin(Angle * degreesToRadians)))
-        ClonedBitmap = New Bitmap(Math.Abs(CInt(newWidth)), Math.Abs(CInt(newHeight)), bmSrc.PixelFormat) ' bmTrg
+        bmTrg = New Bitmap(Math.Abs(CInt(newWidth)), Math.Abs(CInt(newHeight)), bmSrc.PixelFormat)
 
-        Dim rotationPoint As New PointF(ClonedBitmap.Width / 2, ClonedBitmap.Height / 2)
+        Dim rotationPoint As New PointF(bmTrg.Width / 2, bmTrg.Height / 2)
         ' rec2 centres the unrotated source on the larger canvas before the matrix rotates it
         ' about the centre.
-        rec2 = New Rectangle((ClonedBitmap.Width - rec1.Width) / 2, (ClonedBitmap.Height - rec1.Height) / 2, rec1.Width, rec1.Height)
-        Using g As Graphics = Graphics.FromImage(ClonedBitmap)
+        rec2 = New Rectangle((bmTrg.Width - rec1.Width) / 2, (bmTrg.Height - rec1.Height) / 2, rec1.Width, rec1.Height)
+        Using g As Graphics = Graphics.FromImage(bmTrg)
             If Not QuickMode Then
                 g.InterpolationMode = InterpolationMode.HighQualityBicubic
             Else
                 g.InterpolationMode = InterpolationMode.Low
             End If
             If BackGroundBrush IsNot Nothing Then
-                g.FillRectangle(BackGroundBrush, New Rectangle(0, 0, ClonedBitmap.Width, ClonedBitmap.Height))
+                g.FillRectangle(BackGroundBrush, New Rectangle(0, 0, bmTrg.Width, bmTrg.Height))
             Else
                 g.Clear(Color.FromArgb(128, 128, 128))
             End If
@@ -1337,7 +1337,7 @@ Class clsCalc
             g.DrawImage(bmSrc, rec2, rec1, System.Drawing.GraphicsUnit.Pixel)
         End Using
 
-        Return ClonedBitmap
+        Return bmTrg
     End Function
     ''' <summary>
     ''' Maps the angle into 0–360: -30 becomes 330 and 725 becomes 5.
