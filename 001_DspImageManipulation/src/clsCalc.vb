@@ -174,8 +174,8 @@ Class clsCalc
         Dim newStartTime As Date = Now
 
         Dim DebugInfo As Boolean = True
-        Dim MyPixelValue As Integer = -1
-        Dim mConBx As Bitmap = Nothing
+        Dim RadiusToCalc As Integer = -1
+        Dim bmResult As Bitmap = Nothing
 
         ' Adjust entries 6, 9 and 11 override the blur strength, the background blur size and the
         ' contrast when above zero. A caller-supplied array therefore needs at least 12 entries.
@@ -207,7 +207,7 @@ Class clsCalc
             ' Quickest limits sharpening and differencing to a circle around the centre of the
             ' rotated canvas. For a 400 x 300 source the radius is 150 px; -1 in the other modes
             ' means the whole image.
-            MyPixelValue = System.Math.Min(bmSrc.Height, bmSrc.Width) * 0.5
+            RadiusToCalc = System.Math.Min(bmSrc.Height, bmSrc.Width) * 0.5
         End If
 
         '****************************************************
@@ -258,7 +258,7 @@ Class clsCalc
         PixelCalcValue(1) = 1
         PixelCalcValue(2) = 10000
         If SpeedMode = SpeedModeEnum.Quickest Then PixelCalcValue(2) = 5500
-        PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, MyPixelValue)
+        PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, RadiusToCalc)
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
         If mImgTime < sw.ElapsedMilliseconds Then mImgTime = sw.ElapsedMilliseconds : mImgInfo = ProgressWort
@@ -283,9 +283,9 @@ Class clsCalc
         actionIndex += 1
         MainIndex = (actionIndex / totalActions) * 100
 
-        ' 5 is IpiRows. PixelValue is scaled by 1000 because Value holds integers, and IpiZeilen
+        ' PixelValue is scaled by 1000 because Value holds integers, and IpiZeilen
         ' divides it back, so 2.5 becomes 2500 and then 2.5 rows.
-        PixelCalcValue = New Integer() {5, PixelValue * 1000}
+        PixelCalcValue = New Integer() {CalcIndexEnum.IpiRows, PixelValue * 1000}
         PixelManipulationCalc(ImgArray, Nothing, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue)
         sw.Stop()
         If DebugInfo Then Debug.WriteLine("CalcIpi:" & ProgressWort & ": " & sw.ElapsedMilliseconds & "ms")
@@ -337,7 +337,7 @@ Class clsCalc
         ' Value(1) = 0 averages no channel, and Value(2) = 100 keeps the saturation. Equal pixels
         ' map to 128; for example 200 against 100 gives 128 - 100 + 50 = 78.
         PixelCalcValue = New Integer() {CalcIndexEnum.DifferenceGray, 0, 100}
-        PixelManipulationCalc(ImgArray, ImgArray2, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, MyPixelValue)
+        PixelManipulationCalc(ImgArray, ImgArray2, bmSrc.Size, PixelFormat.Format24bppRgb, PixelCalcValue, RadiusToCalc)
         Dim mVerteilungsFaktor As Integer = PixelCalcValue(0)
         m_IpiAnalyseArray = ImgArray.Clone
         sw.Stop()
@@ -459,8 +459,8 @@ Class clsCalc
                                          .Y = ((bmSrc.Height - OriginalBitmapSize.Height) / 2), _
                                          .Width = OriginalBitmapSize.Width, .Height = OriginalBitmapSize.Height}
         'Hier könnte man ruhig ein bmTrg nehmen, das Ergebnis reicht, das Bild dann nur in einem Picbox anzeigen
-        mConBx = New Bitmap(rec.Width, rec.Height, bmSrc.PixelFormat)
-        Using g As Graphics = Graphics.FromImage(mConBx)
+        bmResult = New Bitmap(rec.Width, rec.Height, bmSrc.PixelFormat)
+        Using g As Graphics = Graphics.FromImage(bmResult)
             'Speedmodus
             g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
             g.SmoothingMode = SmoothingMode.None
@@ -484,7 +484,7 @@ Class clsCalc
         ProgressWort = "DONE in " & _
             Math.Round(Now.Subtract(newStartTime).TotalSeconds, 1) _
             & "s" & vbCrLf & "Max: " & mImgInfo & " " & mImgTime & "ms"
-        Return mConBx
+        Return bmResult
         Finally
             ' Cleared at the end of every run, also when a step throws; IsBusy reports this flag.
             DoCopyIsActive = False
@@ -498,32 +498,32 @@ Class clsCalc
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CalcIpiAnalyseValue(ByVal Arr() As Byte, ByVal ImgSize As Size) As Integer
-        Dim Cp1 As Bitmap = ArrayToBitmapData(Arr, ImgSize, PixelFormat.Format24bppRgb)
+        Dim FullBitmap As Bitmap = ArrayToBitmapData(Arr, ImgSize, PixelFormat.Format24bppRgb)
 
-        Dim cp2 As New Bitmap(32, 32, PixelFormat.Format24bppRgb)
-        Using n As Graphics = Graphics.FromImage(cp2)
-            n.InterpolationMode = InterpolationMode.HighQualityBilinear
-            n.DrawImage(Cp1, New Rectangle(0, 0, cp2.Width, cp2.Height), New Rectangle(0, 0, Cp1.Width, Cp1.Height), GraphicsUnit.Pixel)
+        Dim SmallBitmap As New Bitmap(32, 32, PixelFormat.Format24bppRgb)
+        Using g As Graphics = Graphics.FromImage(SmallBitmap)
+            g.InterpolationMode = InterpolationMode.HighQualityBilinear
+            g.DrawImage(FullBitmap, New Rectangle(0, 0, SmallBitmap.Width, SmallBitmap.Height), New Rectangle(0, 0, FullBitmap.Width, FullBitmap.Height), GraphicsUnit.Pixel)
         End Using
-        Cp1.Dispose()
+        FullBitmap.Dispose()
 
-        Arr = BitmapDataToArray(cp2, PixelFormat.Format24bppRgb)
+        Arr = BitmapDataToArray(SmallBitmap, PixelFormat.Format24bppRgb)
 
-        Dim bm(2) As Integer
-        bm(0) = CalcIndexEnum.BlurInternal
-        bm(1) = 2
-        bm(2) = 1000
-        Blur(Arr, Nothing, cp2.Size, cp2.PixelFormat, bm)
+        Dim BlurOptions(2) As Integer
+        BlurOptions(0) = CalcIndexEnum.BlurInternal
+        BlurOptions(1) = 2
+        BlurOptions(2) = 1000
+        Blur(Arr, Nothing, SmallBitmap.Size, SmallBitmap.PixelFormat, BlurOptions)
         Dim NewLineIndex As Integer = Arr.Length / 2
-        Dim b3 As Integer = 0.5 * Arr(NewLineIndex + 0) + 0.5 * Arr(NewLineIndex + 0 + 3)
-        Dim b1 As Integer = 0.5 * Arr(NewLineIndex + 1) + 0.5 * Arr(NewLineIndex + 1 + 3)
-        Dim b2 As Integer = 0.5 * Arr(NewLineIndex + 2) + 0.5 * Arr(NewLineIndex + 2 + 3)
-        Dim mLow As Integer = Math.Min(b3, b1)
-        mLow = Math.Min(b3, b2)
-        mLow = Math.Min(mLow, b1)
-        Dim mHigh As Integer = Math.Max(b3, b1)
-        mHigh = Math.Max(b3, b2)
-        mHigh = Math.Max(mHigh, b1)
+        Dim Channel0 As Integer = 0.5 * Arr(NewLineIndex + 0) + 0.5 * Arr(NewLineIndex + 0 + 3)
+        Dim Channel1 As Integer = 0.5 * Arr(NewLineIndex + 1) + 0.5 * Arr(NewLineIndex + 1 + 3)
+        Dim Channel2 As Integer = 0.5 * Arr(NewLineIndex + 2) + 0.5 * Arr(NewLineIndex + 2 + 3)
+        Dim mLow As Integer = Math.Min(Channel0, Channel1)
+        mLow = Math.Min(Channel0, Channel2)
+        mLow = Math.Min(mLow, Channel1)
+        Dim mHigh As Integer = Math.Max(Channel0, Channel1)
+        mHigh = Math.Max(Channel0, Channel2)
+        mHigh = Math.Max(mHigh, Channel1)
         Dim IpiAnalyseValue As Integer = mHigh - mLow
         IpiAnalyseValue *= 10
         If IpiAnalyseValue > 255 Then IpiAnalyseValue = 255
@@ -568,19 +568,19 @@ Class clsCalc
         ' Row 0 of NewArray is never written, since a copy needs FaktorRowIndex < Index. This
         ' therefore compares the first Stride + 1 bytes against zero: ChangeArt is set when all of
         ' them are below 128.
-        For sind As Integer = 0 To Stride
-            Dim mValue As Integer = Math.Abs(CInt(ImgArray(sind)) - NewArray(sind))
+        For ByteIndex As Integer = 0 To Stride
+            Dim mValue As Integer = Math.Abs(CInt(ImgArray(ByteIndex)) - NewArray(ByteIndex))
             If MaxChangeValue < mValue Then MaxChangeValue = mValue
         Next
         If MaxChangeValue < 128 Then ChangeArt = True
 
         ' The final BitsPerPixel bytes stay unchanged. With ChangeArt, 100 against 60 gives (100 +
         ' 195) / 2 = 148; without it, the plain average 80.
-        For sind As Integer = 0 To ImgArray.Length - BitsPerPixel - 1
+        For ByteIndex As Integer = 0 To ImgArray.Length - BitsPerPixel - 1
             If ChangeArt Then
-                ImgArray(sind) = (ImgArray(sind + 0) * 0.5 + (255 - NewArray(sind)) * 0.5)
+                ImgArray(ByteIndex) = (ImgArray(ByteIndex + 0) * 0.5 + (255 - NewArray(ByteIndex)) * 0.5)
             Else
-                ImgArray(sind + 0) = (ImgArray(sind + 0) * 0.5 + NewArray(sind + 0) * 0.5)
+                ImgArray(ByteIndex + 0) = (ImgArray(ByteIndex + 0) * 0.5 + NewArray(ByteIndex + 0) * 0.5)
             End If
         Next
         ' Nothing converts to 0 for an Integer, the success code of PixelManipulationCalc.
@@ -693,10 +693,9 @@ Class clsCalc
         With ImageSize
             PicCenter = New Point(.Width / 2, .Height / 2)
         End With
-        ' This is the last index, not the length.
-        Dim arraylength As Integer = UBound(ImgArray)
+        Dim lastArrayIndex As Integer = UBound(ImgArray)
         'Arraysize anpassen
-        ReDim ImgArrayCopy(arraylength)
+        ReDim ImgArrayCopy(lastArrayIndex)
         Dim bpp As Integer = BytesInPixelFormat(PixelFormat)
         Stride = GetScanline(ImageSize, PixelFormat)
         'zugehörige Werte festlegen
@@ -750,7 +749,7 @@ Class clsCalc
                 For x2 As Integer = 0 To ImageSize.Width
                     newIndex = (y * Stride + x2 * bpp)
 
-                    If newIndex + bpp > arraylength Then
+                    If newIndex + bpp > lastArrayIndex Then
                         Exit For
                     End If
                     'Werte eines Pixel ermitteln
@@ -1102,7 +1101,7 @@ Class clsCalc
                     End If
                 Next
 
-                If (newIndex > arraylength) Then
+                If (newIndex > lastArrayIndex) Then
 
                     Exit For
                 End If
@@ -1148,39 +1147,39 @@ Class clsCalc
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function BackGroundBlur(ByRef ImgArray() As Byte, ByVal ImgSize As Size, ByVal PixFormat As PixelFormat, ByVal BlurSize As Integer) As Integer
-        Dim Rc, mBend As Integer
-        Dim iA As Integer
-        Dim iB As Integer
-        Dim i88(2) As Integer
-        Dim r88() As Byte = ImgArray.Clone
+        Dim GrayValue, Index As Integer
+        Dim bpp As Integer
+        Dim BlurResult As Integer
+        Dim BlurOptions(2) As Integer
+        Dim BlurredArray() As Byte = ImgArray.Clone
 
-        i88(0) = 3
-        i88(1) = 2
-        i88(2) = BlurSize
-        ' i88 holds BlurInternal, soft mode and the strength, the same layout Blur expects.
-        iB = Blur(r88, Nothing, ImgSize, PixFormat, i88)
+        BlurOptions(0) = CalcIndexEnum.BlurInternal
+        BlurOptions(1) = 2
+        BlurOptions(2) = BlurSize
+        ' BlurOptions holds BlurInternal, soft mode and the strength, the same layout Blur expects.
+        BlurResult = Blur(BlurredArray, Nothing, ImgSize, PixFormat, BlurOptions)
         If My.Computer.Name = "DEVLAPTOP.example" Then
-            Dim bmDBGSrc As Bitmap = ArrayToBitmapData(r88, ImgSize, PixFormat)
+            Dim bmDBGSrc As Bitmap = ArrayToBitmapData(BlurredArray, ImgSize, PixFormat)
             bmDBGSrc.Save("C:\blurtest.bmp", System.Drawing.Imaging.ImageFormat.Bmp)
         End If
         Select Case PixFormat
             Case PixelFormat.Format24bppRgb
-                iA = 3
+                bpp = 3
             Case PixelFormat.Format32bppRgb
-                iA = 4
+                bpp = 4
             Case Else
-                iA = 3
+                bpp = 3
         End Select
-        For mBend = 0 To ImgArray.Length - 1 - iA Step iA
-            Rc = (CInt(r88(mBend + 0)) + r88(mBend + 1) + r88(mBend + 2)) / 3
-            If Rc < 128 Then
-                ImgArray(mBend + 0) = 255 - ImgArray(mBend + 0)
-                ImgArray(mBend + 1) = 255 - ImgArray(mBend + 1)
-                ImgArray(mBend + 2) = 255 - ImgArray(mBend + 2)
+        For Index = 0 To ImgArray.Length - 1 - bpp Step bpp
+            GrayValue = (CInt(BlurredArray(Index + 0)) + BlurredArray(Index + 1) + BlurredArray(Index + 2)) / 3
+            If GrayValue < 128 Then
+                ImgArray(Index + 0) = 255 - ImgArray(Index + 0)
+                ImgArray(Index + 1) = 255 - ImgArray(Index + 1)
+                ImgArray(Index + 2) = 255 - ImgArray(Index + 2)
             End If
             If CancelOperation Then Exit For
         Next
-        Return iB
+        Return BlurResult
     End Function
 
     ''' <summary>
@@ -1189,11 +1188,10 @@ Class clsCalc
     ''' </summary>
     Private Sub FarbSaettigung(ByVal Factor As Single, ByRef Red As Integer, ByRef Green As Integer, ByRef Blue As Integer)
         If Factor = 1 Then Exit Sub
-        Dim Saettiungsfaktor As Single = Factor
         Dim GrayValue As Integer = (Red + Green + Blue) / 3
-        Red = Saettiungsfaktor * Red + (1 - Saettiungsfaktor) * GrayValue
-        Green = Saettiungsfaktor * Green + (1 - Saettiungsfaktor) * GrayValue
-        Blue = Saettiungsfaktor * Blue + (1 - Saettiungsfaktor) * GrayValue
+        Red = Factor * Red + (1 - Factor) * GrayValue
+        Green = Factor * Green + (1 - Factor) * GrayValue
+        Blue = Factor * Blue + (1 - Factor) * GrayValue
     End Sub
 
 
@@ -1211,13 +1209,13 @@ Class clsCalc
     Private Function NoiseReduction(ByVal Arr() As Byte, ByVal Index As Integer, ByVal StepSize As Byte, ByVal ColorTollerance As Byte, ByVal bpp As Integer, ByVal Stride As Integer) As Byte
         Dim returnValue As Byte
         Dim newColorValue As Byte
-        Dim varx As Single
+        Dim StepsLeft As Single
         If ColorTollerance <= 0 Then ColorTollerance = 1
         Dim indexleft As Integer = Index
         Dim indexright As Integer = Index
         Dim indextop As Integer = Index
         Dim indexbottom As Integer = Index
-        varx = StepSize
+        StepsLeft = StepSize
         ' The dictionary is a class field cleared on every call, so calls must not overlap.
         NoiseReductionDictionary.Clear()
         ' Returned only when no neighbour lies inside the array; otherwise the first key met with
@@ -1274,16 +1272,16 @@ Class clsCalc
             End If
 
 
-            varx -= 1
-            If varx < 0 Then Exit Do
+            StepsLeft -= 1
+            If StepsLeft < 0 Then Exit Do
         Loop
         Dim mCount As Integer = -1
         For Each colorKey As Byte In NoiseReductionDictionary.Keys
             If CancelOperation Then Exit For
-            If mCount = -1 OrElse CInt(NoiseReductionDictionary(colorKey)) > mCount Then
+            If mCount = -1 OrElse NoiseReductionDictionary(colorKey) > mCount Then
                 returnValue = colorKey : mCount = NoiseReductionDictionary(colorKey)
             End If
-            varx -= 1
+            StepsLeft -= 1
         Next
         Return returnValue
     End Function
@@ -1300,7 +1298,7 @@ Class clsCalc
         ' This returns the same object, not a copy; the caller must not dispose it twice.
         If m_CancelOperation Then Return bmSrc
         Angle = MyTrimAngle(Angle)
-        Dim ClonedBitmap As Bitmap
+        Dim bmTrg As Bitmap
         Dim rec1, rec2 As Rectangle
         Dim m As New Drawing2D.Matrix()
 
@@ -1315,20 +1313,20 @@ Class clsCalc
         'Die Zielgröße
         newWidth = Math.Abs((rec1.Height * Math.Sin(Angle * degreesToRadians))) + Math.Abs((rec1.Width * Math.Cos(Angle * degreesToRadians)))
         newHeight = Math.Abs((rec1.Height * Math.Cos(Angle * degreesToRadians))) + Math.Abs((rec1.Width * Math.Sin(Angle * degreesToRadians)))
-        ClonedBitmap = New Bitmap(Math.Abs(CInt(newWidth)), Math.Abs(CInt(newHeight)), bmSrc.PixelFormat) ' bmTrg
+        bmTrg = New Bitmap(Math.Abs(CInt(newWidth)), Math.Abs(CInt(newHeight)), bmSrc.PixelFormat)
 
-        Dim rotationPoint As New PointF(ClonedBitmap.Width / 2, ClonedBitmap.Height / 2)
+        Dim rotationPoint As New PointF(bmTrg.Width / 2, bmTrg.Height / 2)
         ' rec2 centres the unrotated source on the larger canvas before the matrix rotates it
         ' about the centre.
-        rec2 = New Rectangle((ClonedBitmap.Width - rec1.Width) / 2, (ClonedBitmap.Height - rec1.Height) / 2, rec1.Width, rec1.Height)
-        Using g As Graphics = Graphics.FromImage(ClonedBitmap)
+        rec2 = New Rectangle((bmTrg.Width - rec1.Width) / 2, (bmTrg.Height - rec1.Height) / 2, rec1.Width, rec1.Height)
+        Using g As Graphics = Graphics.FromImage(bmTrg)
             If Not QuickMode Then
                 g.InterpolationMode = InterpolationMode.HighQualityBicubic
             Else
                 g.InterpolationMode = InterpolationMode.Low
             End If
             If BackGroundBrush IsNot Nothing Then
-                g.FillRectangle(BackGroundBrush, New Rectangle(0, 0, ClonedBitmap.Width, ClonedBitmap.Height))
+                g.FillRectangle(BackGroundBrush, New Rectangle(0, 0, bmTrg.Width, bmTrg.Height))
             Else
                 g.Clear(Color.FromArgb(128, 128, 128))
             End If
@@ -1339,7 +1337,7 @@ Class clsCalc
             g.DrawImage(bmSrc, rec2, rec1, System.Drawing.GraphicsUnit.Pixel)
         End Using
 
-        Return ClonedBitmap
+        Return bmTrg
     End Function
     ''' <summary>
     ''' Maps the angle into 0–360: -30 becomes 330 and 725 becomes 5.
@@ -1363,18 +1361,18 @@ Class clsCalc
                                      ByVal ColToChange_Blue As Byte, _
                                  ByVal Tollerance As Integer, ByVal ExpandSize As Single, _
                                  ByVal bpp As Integer, ByVal Stride As Integer, ByVal InvertColorSelection As Boolean, ByVal InvertFunction As Boolean) As Boolean
-        Dim SelectCorrectColor, GelbBeSsr, gelbGruenSr, gelbBlausSr As Boolean
+        Dim SelectCorrectColor, RedInRange, GreenInRange, BlueInRange As Boolean
         Dim Mred As Byte = Arr(Index + 0)
         Dim MGreen As Byte = Arr(Index + 1)
         Dim Mblue As Byte = Arr(Index + 2)
 
         'kontrolle, ob  und wenn ja, welcher Farbton getroffen wird
-        If Mred >= ColToChange_Red - Tollerance And Mred <= ColToChange_Red + Tollerance Then GelbBeSsr = True
-        If MGreen >= ColToChange_Green - Tollerance And MGreen <= ColToChange_Green + Tollerance Then gelbGruenSr = True
-        If Mblue >= ColToChange_Blue - Tollerance And Mblue <= ColToChange_Blue + Tollerance Then gelbBlausSr = True
+        If Mred >= ColToChange_Red - Tollerance And Mred <= ColToChange_Red + Tollerance Then RedInRange = True
+        If MGreen >= ColToChange_Green - Tollerance And MGreen <= ColToChange_Green + Tollerance Then GreenInRange = True
+        If Mblue >= ColToChange_Blue - Tollerance And Mblue <= ColToChange_Blue + Tollerance Then BlueInRange = True
 
         'Wenn alle erfüllt sind, dann Pixel kopieren und isolieren
-        If GelbBeSsr And gelbGruenSr And gelbBlausSr Then SelectCorrectColor = True
+        If RedInRange And GreenInRange And BlueInRange Then SelectCorrectColor = True
 
         'gilt für alle
         If InvertColorSelection Then SelectCorrectColor = Not SelectCorrectColor
@@ -1437,13 +1435,10 @@ Class clsCalc
     End Function
 
     ''' <summary>
-    ''' Factor is the weight of Red1: 0.25 with 200 and 100 gives 125.
+    ''' Factor is the weight of Byte1: 0.25 with 200 and 100 gives 125.
     ''' </summary>
-    Private Function GetFactorByte(ByVal Red1 As Byte, ByVal Red2 As Byte, ByVal Factor As Single) As Byte
-        Dim rnd1, rnd2 As Integer
-        rnd1 = Red1
-        rnd2 = Red2
-        Dim mReturn As Integer = rnd1 * Factor + rnd2 * (1 - Factor)
+    Private Function GetFactorByte(ByVal Byte1 As Byte, ByVal Byte2 As Byte, ByVal Factor As Single) As Byte
+        Dim mReturn As Integer = Byte1 * Factor + Byte2 * (1 - Factor)
         Return ByteTrim(mReturn)
     End Function
     Private Function SharpThisColor(ByRef Arr() As Byte, ByVal Index As Integer, ByVal BlurValue As Single, ByVal bpp As Integer, ByVal Stride As Integer, ByVal InvertFunction As Boolean, ByVal StepSize As Integer) As Byte
