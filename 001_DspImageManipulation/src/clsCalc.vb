@@ -1513,7 +1513,6 @@ Class clsCalc
     ''' <remarks></remarks>
     Private Function BlurThisColor(ByRef Arr() As Byte, ByVal Index As Integer, ByVal BlurValue As Single, ByVal bpp As Integer, ByVal Stride As Integer, ByVal InvertFunction As Boolean) As Byte
         Dim rndArray(3) As Byte
-        Dim CalculationValue As Single
         Dim IndexOnGrayPixel As Single = BlurValue Mod 1
         Dim lastValue As Integer
         rndArray(0) = Arr(Index)
