@@ -574,7 +574,6 @@ Partial Public Class clsBaumer
         ' connection stays intact.
         Dim G As String = ""
         Dim i01 As Integer
-        Dim C As Integer
         Dim i As Integer
         Dim j As Integer
         Dim Ret As Integer = 1
@@ -741,7 +740,6 @@ Partial Public Class clsBaumer
     Private Function ConnectToCamera(ByVal CameraName As String, ByVal PinInputIndex As Integer, ByVal Opt As OptionEnum) As String
         Dim BgapiVersion As String = ""
         Dim i01 As Integer
-        Dim C As Integer
         Dim i As Integer
         Dim j As Integer
         Dim CameraFound As Boolean
@@ -1244,33 +1242,22 @@ Partial Public Class clsBaumer
         If Me.Play = False Then Exit Function
 
         Dim i01 As Integer
-        Dim i02 As Boolean
-        Dim CurrentRedFaktor As Single
-        Dim CurrentGreenFaktor As Single
-        Dim CurrentBlueFaktor As Single
 
         Dim RedLevels(255) As Integer
         Dim GreenLevels(255) As Integer
         Dim BlueLevels(255) As Integer
-        Dim ColorMax As Integer
         Dim ColorTollerance As Single
 
         Dim CurrentRedLightFaktor As Single = 1
         Dim CurrentGreenLightFaktor As Single = 1
         Dim CurrentBlueLightFaktor As Single = 1
-        Dim MinFaktor As Single
         Dim BrightReserve As Boolean = False
         Dim FaktorsCorrected As Single = 1
         Dim AlertSet As Boolean = False
-        Dim ColorThresholdFail As Boolean
 
-        Dim BrightReserveRed As Boolean
-        Dim BrightReserveGreen As Boolean
-        Dim BrightReserveBlue As Boolean
         Dim MaximumWhiteIntensity As Integer
 
         Dim Diagnostic00 As Integer = 0
-        Dim Diagnostic01 As Boolean
 
         Dim LocalAutoWhiteBalanceRed As Boolean
         Dim LocalAutoWhiteBalanceGreen As Boolean
@@ -1279,7 +1266,6 @@ Partial Public Class clsBaumer
         Dim NewExposureTime As Single = Me.ExposureTime
         Dim ExposureIsCorrected As Boolean = False
         Dim NewRed, NewGreen, NewBlue As Single
-        Dim FastMode() As Byte
         Dim DoNotAskCamForRgbValues As Boolean = False
         Dim ImageByteLenghtForThisColor As Integer
         Dim CorrectColorFaktor As Boolean
